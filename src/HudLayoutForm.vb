@@ -1,0 +1,90 @@
+Imports AlbeTo.INIWriterReaderEngine
+
+Friend NotInheritable Class HudLayoutForm
+    'Shows rectangles on form and save configuration to ini file
+
+    Public Sub New()
+        MyBase.New()
+        Me.InitializeComponent()
+    End Sub
+
+#Region "You can modify only from here to end"
+
+    Private Sub Lateral(ByVal sender As Object, ByVal e As System.EventArgs) Handles TopLeftBox.TextChanged, MiddleLeftBox.TextChanged, BottomLeftBox.TextChanged, _
+    TopRightBox.TextChanged, MiddleRightBox.TextChanged, BottomRightBox.TextChanged, _
+    TopCenterBox.TextChanged, MiddleCenterBox.TextChanged, BottomCenterBox.TextChanged ' Shows rectangles on form when we change value into textboxes
+        ' Errors jump to eh and are ignored, so half-typed text like "10;20" moves the panel, then
+        ' stops at the first missing or non-numeric field.
+        On Error GoTo eh
+        Dim Dat1, Dat2() As String
+        Dat1 = CType(sender, TextBox).Text
+        Dat2 = Dat1.Split(";"c)
+        ' Each box's Name ("TxtHG" and so on) maps to a preview panel by swapping "Txt" for "Pan".
+        ' Renaming either control makes IndexOfKey return -1, and the error is silently swallowed.
+        With DirectCast(Canvas.Controls(Canvas.Controls.IndexOfKey(CType(sender, TextBox).Name.Replace("Txt", "Pan"))), Panel)
+            .Left = Dat2(0)
+            .Top = Dat2(1)
+            .Width = Dat2(2)
+            .Height = Dat2(3)
+        End With
+eh:
+    End Sub
+
+    Private Sub AddXY(ByVal sender As Object, ByVal e As KeyEventArgs) Handles TopLeftBox.KeyDown, MiddleLeftBox.KeyDown, BottomLeftBox.KeyDown, _
+    TopRightBox.KeyDown, MiddleRightBox.KeyDown, BottomRightBox.KeyDown, _
+    TopCenterBox.KeyDown, MiddleCenterBox.KeyDown, BottomCenterBox.KeyDown ' change values into textboxes with arrow up and down pressing
+        On Error GoTo eh
+        If e.KeyCode <> Keys.Up And e.KeyCode <> Keys.Down Then Exit Sub
+        Dim sSelStart, sSelLength As Integer
+        sSelStart = CType(sender, TextBox).SelectionStart
+        If e.KeyCode = Keys.Up Then
+            sSelLength = CType(sender, TextBox).SelectionLength + 3
+            ' A string plus a number adds numerically, so a digit run must be selected. An empty
+            ' or non-numeric selection raises an error and nothing changes.
+            CType(sender, TextBox).SelectedText = CType(sender, TextBox).SelectedText + 1
+        End If
+        If e.KeyCode = Keys.Down Then
+            sSelLength = CType(sender, TextBox).SelectionLength + 1
+            CType(sender, TextBox).SelectedText = CType(sender, TextBox).SelectedText - 1
+        End If
+        ' Setting SelectedText moves the caret, so the old position is restored.
+        CType(sender, TextBox).SelectionStart = sSelStart
+        CType(sender, TextBox).SelectionLength = sSelLength
+eh:
+    End Sub
+
+    Private Sub saveiniview(ByVal sender As Object, ByVal e As System.EventArgs) Handles SaveButton.Click 'Save actual layout to .ini
+        If SaveDialog.ShowDialog = DialogResult.Cancel Then Exit Sub
+        Dim menu As New INIWriterReaderEngine
+        Dim cw As IniWriteRequest = New IniWriteRequest
+        cw.SetFilePath(SaveDialog.FileName)
+        cw.SetMode(ConversionMode.Version)
+        cw.SetSection("Welreto Anti-Cheat Launcher")
+        For i As Integer = 0 To Me.Controls.Count - 1
+            ' Only the nine "Txt" boxes are written, each keyed by its Name.
+            If Microsoft.VisualBasic.Left(Controls(i).Name, 3) = "Txt" Then
+                cw.SetKey(Controls(i).Name)
+                cw.SetValue(Controls(i).Text)
+                INIWriterReaderEngine.WriteIniEntry(cw)
+            End If
+        Next
+    End Sub
+
+    Private Sub LoadViewIni(ByVal sender As Object, ByVal e As System.EventArgs) Handles LoadButton.Click 'Load a layout of ini file
+        If LoadDialog.ShowDialog = DialogResult.Cancel Then Exit Sub
+        Dim menu As New INIWriterReaderEngine
+        Dim cr As IniReadRequest = New IniReadRequest
+        cr.SetFilePath(LoadDialog.FileName)
+        cr.SetMode(ConversionMode.Version)
+        cr.SetSection("Welreto Anti-Cheat Launcher")
+        For i As Integer = 0 To Me.Controls.Count - 1
+            If Microsoft.VisualBasic.Left(Controls(i).Name, 3) = "Txt" Then
+                cr.SetKey(Controls(i).Name)
+                ' Setting Text raises TextChanged, which redraws the preview through Lateral.
+                Controls(i).Text = INIWriterReaderEngine.ReadIniEntry(cr)
+            End If
+        Next
+    End Sub
+#End Region
+
+End Class
