@@ -57,14 +57,14 @@ eh:
         If SaveDialog.ShowDialog = DialogResult.Cancel Then Exit Sub
         Dim menu As New INIWriterReaderEngine
         Dim cw As IniWriteRequest = New IniWriteRequest
-        cw.SetFilePath(SaveDialog.FileName)
-        cw.SetMode(ConversionMode.Version)
-        cw.SetSection("Welreto Anti-Cheat Launcher")
+        cw.PathWhereTheININame = SaveDialog.FileName
+        cw.KWriterReadFunc = ConversionMode.Version : cw.SecWriterReadFunc = ConversionMode.Version : cw.ValWriterReadFunc = ConversionMode.Version
+        cw.INIvaluetowriteSec = "Welreto Anti-Cheat Launcher"
         For i As Integer = 0 To Me.Controls.Count - 1
             ' Only the nine "Txt" boxes are written, each keyed by its Name.
             If Microsoft.VisualBasic.Left(Controls(i).Name, 3) = "Txt" Then
-                cw.SetKey(Controls(i).Name)
-                cw.SetValue(Controls(i).Text)
+                cw.INIvaluetowriteK = Controls(i).Name
+                cw.INIvaluetowriteVal = Controls(i).Text
                 INIWriterReaderEngine.WriteIniEntry(cw)
             End If
         Next
@@ -74,12 +74,12 @@ eh:
         If LoadDialog.ShowDialog = DialogResult.Cancel Then Exit Sub
         Dim menu As New INIWriterReaderEngine
         Dim cr As IniReadRequest = New IniReadRequest
-        cr.SetFilePath(LoadDialog.FileName)
-        cr.SetMode(ConversionMode.Version)
-        cr.SetSection("Welreto Anti-Cheat Launcher")
+        cr.PathWhereTheININame = LoadDialog.FileName
+        cr.ReadInputFunc = ConversionMode.Version : cr.ReadInputSec = ConversionMode.Version : cr.ReadResultMod = ConversionMode.Version
+        cr.Parse4Section = "Welreto Anti-Cheat Launcher"
         For i As Integer = 0 To Me.Controls.Count - 1
             If Microsoft.VisualBasic.Left(Controls(i).Name, 3) = "Txt" Then
-                cr.SetKey(Controls(i).Name)
+                cr.Parse4Value = Controls(i).Name
                 ' Setting Text raises TextChanged, which redraws the preview through Lateral.
                 Controls(i).Text = INIWriterReaderEngine.ReadIniEntry(cr)
             End If

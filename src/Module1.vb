@@ -22,11 +22,11 @@ Partial Public NotInheritable Class INIWriterReaderEngine
         lola.ReadInputFunc = ModifierFunc
         lola.ReadInputSec = ModifierFunc
         lola.ReadResultMod = ModifierFunc
-        lola.Parse4Section = ResourceStrings.adf(-1015026923)
+        lola.Parse4Section = ResourceStrings.GetString(-1015026923)
         lola.Parse4Value = Key
         ' The resource suffix is appended to the folder path as is, with no separator added. It
         ' must therefore carry its own separator for the file to land inside that folder.
-        lola.PathWhereTheININame = FileIO.SpecialDirectories.CurrentUserApplicationData + ResourceStrings.adf(-1015026940)
+        lola.PathWhereTheININame = FileIO.SpecialDirectories.CurrentUserApplicationData + ResourceStrings.GetString(-1015026940)
         Return ReadIniEntry(lola)
     End Function
     ''' <summary>
@@ -104,10 +104,10 @@ Dudu2:
         Ini_Writer_O.KWriterReadFunc = Whatisthevalue
         Ini_Writer_O.SecWriterReadFunc = Whatisthevalue
         Ini_Writer_O.ValWriterReadFunc = Whatisthevalue
-        Ini_Writer_O.INIvaluetowriteSec = ResourceStrings.adf(-1015026923)
+        Ini_Writer_O.INIvaluetowriteSec = ResourceStrings.GetString(-1015026923)
         Ini_Writer_O.INIvaluetowriteK = key
         Ini_Writer_O.INIvaluetowriteVal = Value
-        Ini_Writer_O.PathWhereTheININame = FileIO.SpecialDirectories.CurrentUserApplicationData + ResourceStrings.adf(-1015026940)
+        Ini_Writer_O.PathWhereTheININame = FileIO.SpecialDirectories.CurrentUserApplicationData + ResourceStrings.GetString(-1015026940)
         WriteIniEntry(Ini_Writer_O)
         Ini_Writer_M_This_Module_Info_Of_This_Module = Nothing
     End Sub

@@ -33,7 +33,7 @@ Option Explicit On
 	End Function
 
 	Private Function FindTaskbarWindow() As Integer
-		Dim className As String = ResourceStrings.adf(-1015024641)
+		Dim className As String = ResourceStrings.GetString(-1015024641)
 		Dim windowName As String = String.Empty
 
 		FindTaskbarWindow = TaskbarController.FindWindow(className, windowName)
@@ -52,7 +52,7 @@ Option Explicit On
 
 		' A zero return is reported in a message box only. No exception is raised.
 		If Short_Return = 0 Then
-			MsgBox(ResourceStrings.adf(-1015024685), MsgBoxStyle.Critical, ResourceStrings.adf(-1015024861))
+			MsgBox(ResourceStrings.GetString(-1015024685), MsgBoxStyle.Critical, ResourceStrings.GetString(-1015024861))
 		End If
 	End Sub
 

@@ -1,0 +1,4 @@
+Partial Public NotInheritable Class ProcessMonitors
+    Public NotInheritable Class ProcessState
+    End Class
+End Class

@@ -1,0 +1,1 @@
+/* Stand-in for kernel32.dll: to be written (INI files). */

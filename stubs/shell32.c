@@ -1,0 +1,1 @@
+/* Stand-in for shell32.dll: to be written (taskbar state). */
