@@ -114,7 +114,7 @@ Not_found:
     Public Shared Function UnmaskText(ByVal a As String) As String
         On Error Resume Next
         Dim Result As String = String.Empty
-        If Mid(a, 1, 5) <> "welreto@" Then
+        If Mid(a, 1, 8) <> "welreto@" Then
             Err.Raise(515, "[Welreto Encryption]", "This string is not encrypted by Welreto Encryption.")
             Return Result
         Else
@@ -166,8 +166,8 @@ UnexpectedError:
 
     Private Function SDenc(ByVal a As Integer) As String
         Select Case a.ToString.Length
-            Case 2 : Return "00" & a.ToString
-            Case 1 : Return "000" & a.ToString
+            Case 2 : Return "9" & a.ToString
+            Case 1 : Return "80" & a.ToString
         End Select
         Return (CInt(Left(a.ToString, 1)) + 4) & Mid(a.ToString, 2, 2)
     End Function
@@ -472,11 +472,11 @@ UnexpectedError:
     Public Function SplitByDelimiter(ByRef Str1 As String, ByRef My_Char As String) As String()
         On Error Resume Next
         Dim Temp(0) As String, i, j As Int16, c, End_All As Integer, Temp2 As String, Temp3 As String
-        Temp2 = Replace(Str1, My_Char, vbCrLf)
+        Temp2 = Replace(Str1, My_Char, vbLf)
         End_All = Len(Temp2)
         For i = 1 To End_All
             Temp3 = Mid(Temp2, i, 1)
-            If Temp3 = vbCrLf Then
+            If Temp3 = vbLf Then
                 If c = 0 Then
                     Temp(j) = Mid(Temp2, 1, i - 1)
                     j = j + 1
@@ -492,7 +492,7 @@ UnexpectedError:
             End If
             If i = End_All Then
                 Temp3 = Mid(Temp2, i, 1)
-                If Not Temp3 = vbCrLf Then
+                If Not Temp3 = vbLf Then
                     If c = 0 Then
                         Temp(j) = Temp2
                         j = j + 1
