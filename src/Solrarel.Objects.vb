@@ -221,7 +221,7 @@ Partial Public NotInheritable Class FadeController
         If axis = Direction.Horizontal Or axis = Direction.Both Then
             If (target.Left + amount) <= maximumX And (target.Left + amount) >= minimumX Then
                 target.Left += amount
-                target.Top -= amount / 2
+                target.Left -= amount / 2
             End If
         End If
 
