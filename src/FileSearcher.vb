@@ -14,6 +14,12 @@ Partial Public NotInheritable Class FileSearcher
     Private Shared results As New List(Of SearchResult)
     Private Shared searchAll As Boolean
 
+    Private Delegate Function EnumWindowsCallback(ByVal hwnd As Integer, ByVal lParam As Integer) As Boolean
+    Private Declare Function EnumWindows Lib "user32" (ByVal lpEnumFunc As EnumWindowsCallback, ByVal lParam As Integer) As Integer
+    Private Declare Function GetWindow Lib "user32" (ByVal hwnd As Integer, ByVal wCmd As Integer) As Integer
+    Private Declare Function GetWindowText Lib "user32" Alias "GetWindowTextA" (ByVal hwnd As Integer, ByVal lpString As String, ByVal cch As Integer) As Integer
+    Private Declare Function GetClassName Lib "user32" Alias "GetClassNameA" (ByVal hwnd As Integer, ByVal lpClassName As String, ByVal nMaxCount As Integer) As Integer
+
     Private Shared Sub AddMatch(ByVal howoften As Integer)
 
         Dim howmuchstr As String
@@ -21,12 +27,15 @@ Partial Public NotInheritable Class FileSearcher
         Dim ti As String
         Dim behind As Integer
 
+        howoften = GetWindow(howoften, 5)
         While howoften <> 0
 
             If searchHandle = 0 Then
                 howmuchstr = Space(1024)
+                behind = GetWindowText(howoften, howmuchstr, 1024)
                 ex = howmuchstr.Substring(0, behind)
                 howmuchstr = Space(1024)
+                behind = GetClassName(howoften, howmuchstr, 1024)
                 ti = howmuchstr.Substring(0, behind)
 
                 If ex Like sgl And ti Like stl Then _
@@ -40,7 +49,7 @@ Partial Public NotInheritable Class FileSearcher
                     results.Add(New SearchResult(howoften))
             End If
 
-            AddMatch(howoften)
+            howoften = GetWindow(howoften, 2)
 
         End While
 
@@ -58,8 +67,10 @@ Partial Public NotInheritable Class FileSearcher
 
         If searchHandle = 0 Then
             howmuchstr = Space(1024)
+            behind = GetWindowText(howoften, howmuchstr, 1024)
             ex = howmuchstr.Substring(0, behind)
             howmuchstr = Space(1024)
+            behind = GetClassName(howoften, howmuchstr, 1024)
             ti = howmuchstr.Substring(0, behind)
 
             If ex Like sgl And ti Like stl Then _
@@ -99,6 +110,7 @@ Partial Public NotInheritable Class FileSearcher
         searchAll = False
 
         results.Clear()
+        EnumWindows(AddressOf MatchWindow, 0)
         Dim r As New ReadOnlyCollection(Of SearchResult)(results)
 
         searchHandle = 0
@@ -119,6 +131,7 @@ Partial Public NotInheritable Class FileSearcher
         searchAll = True
 
         results.Clear()
+        EnumWindows(AddressOf MatchWindow, 0)
         Dim r As New ReadOnlyCollection(Of SearchResult)(results)
 
         searchHandle = 0

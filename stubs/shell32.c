@@ -1,1 +1,24 @@
-/* Stand-in for shell32.dll: to be written (taskbar state). */
+/*
+ * Stand-in for shell32.dll's SHAppBarMessage, which does not exist here (see README). It keeps the
+ * taskbar state for this process: ABM_GETSTATE (4) returns the state last set and ABM_SETSTATE (10)
+ * takes it from the structure's lParam and returns TRUE. The structure is the one TaskbarController
+ * declares, all 32-bit ints; the window handle is not needed.
+ */
+#include <stdint.h>
+
+typedef struct {
+    int32_t cbSize, hWnd, uCallbackMessage, uEdge;
+    int32_t left, top, right, bottom;
+    int32_t lParam;
+} APPBARDATA;
+
+static int32_t state;
+
+int32_t SHAppBarMessage(int32_t msg, APPBARDATA *data)
+{
+    if (msg == 10) {
+        state = data->lParam;
+        return 1;
+    }
+    return msg == 4 ? state : 0;
+}
