@@ -263,7 +263,7 @@ Partial Class HudLayoutForm
         Me.LoadButton.Name = "Button1"
         Me.LoadButton.Size = New System.Drawing.Size(86, 30)
         Me.LoadButton.TabIndex = 39
-        Me.LoadButton.Text = "Save As..."
+        Me.LoadButton.Text = "Open..."
         Me.LoadButton.UseVisualStyleBackColor = True
         '
         'SaveButton
@@ -272,7 +272,7 @@ Partial Class HudLayoutForm
         Me.SaveButton.Name = "Button2"
         Me.SaveButton.Size = New System.Drawing.Size(86, 30)
         Me.SaveButton.TabIndex = 40
-        Me.SaveButton.Text = "Open..."
+        Me.SaveButton.Text = "Save As..."
         Me.SaveButton.UseVisualStyleBackColor = True
         '
         'LoadDialog

@@ -24,6 +24,7 @@ Partial Class LauncherForm
         '
         Me.SkinPanel.Location = New System.Drawing.Point(0, 0)
         Me.SkinPanel.Name = "SkinPanel"
+        Me.SkinPanel.Size = New System.Drawing.Size(35, 35)
         Me.SkinPanel.TargetControl = Me
         '
         'LauncherForm

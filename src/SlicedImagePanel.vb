@@ -342,9 +342,11 @@ Partial Public NotInheritable Class SlicedImagePanel
                 Dim idk As New HudLayoutForm
                 laddAll(idk, "Maximum")
 
-                ' The dialog result is ignored here, so the target boxes are applied however the
-                ' dialog was closed.
-                idk.ShowDialog()
+                ' Cancel discards whatever was typed in the boxes, and the target rectangles stay
+                ' as they were.
+                If idk.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+                    Exit Property
+                End If
 
                 apply(idk, "Maximum")
 

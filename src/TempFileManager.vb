@@ -37,6 +37,7 @@ Partial Public NotInheritable Class TempFileManager
             For i As Byte = 1 To length : CreateUniqueFile &= Hex(rng.Next(0, 16 + 1)) : Next : CreateUniqueFile &= ".wacff"
         Loop While (DataFileExists(CreateUniqueFile))
         CreateUniqueFile = GetVersionDirectory() & "\files\" & CreateUniqueFile
+        EnsureDirectory(GetVersionDirectory() & "\files\")
         ' Creates an empty file, which reserves the chosen name on disk.
         Using stream = New IO.FileStream(CreateUniqueFile, IO.FileMode.Create) : stream.Close() : End Using
     End Function
@@ -84,6 +85,7 @@ Partial Public NotInheritable Class TempFileManager
             For i As Byte = 1 To length : CreateUniqueFileIn &= Hex(rng.Next(0, 16 + 1)) : Next : CreateUniqueFileIn &= ".wacff"
         Loop While (ExistsInDirectory(CreateUniqueFileIn, folderName))
         CreateUniqueFileIn = GetDirectoryFor(folderName) & "\files\" & CreateUniqueFileIn
+        EnsureDirectory(GetDirectoryFor(folderName) & "\files\")
         Using stream = New IO.FileStream(CreateUniqueFileIn, IO.FileMode.Create) : stream.Close() : End Using
     End Function
     Public Shared Function DeleteFileIn(ByVal filePath As String, ByVal folderName As String, ByVal mode As DeleteMode) As Boolean

@@ -1,5 +1,5 @@
 Partial Public NotInheritable Class WindowDrag
-    Private Declare Function SendMessage Lib "User32" Alias "SendMessageA" (ByVal hWnd As Integer, ByVal msg As Integer, ByVal wParam As Integer, ByRef lParam As Object) As Integer
+    Private Declare Function SendMessage Lib "User32" Alias "SendMessageA" (ByVal hWnd As Integer, ByVal msg As Integer, ByVal wParam As Integer, ByRef lParam As Integer) As Integer
     Private Declare Sub ReleaseCapture Lib "User32" Alias "ReleaseCapture" ()
     Public Shared Sub DragWindow(ByRef handle As Integer)
         Call ReleaseCapture()

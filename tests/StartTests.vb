@@ -1,0 +1,98 @@
+Imports System.Reflection
+
+Public Class StartTests
+    ' The User32 stand-in writes each call on native standard error: fd 2 is pointed at a file meanwhile.
+    Private Declare Function open Lib "libc" (ByVal path As String, ByVal flags As Integer, ByVal mode As Integer) As Integer
+    Private Declare Function dup Lib "libc" (ByVal fd As Integer) As Integer
+    Private Declare Function dup2 Lib "libc" (ByVal fd As Integer, ByVal fd2 As Integer) As Integer
+    Private Declare Function close Lib "libc" (ByVal fd As Integer) As Integer
+
+    Private Shared Function NativeErrorOf(ByVal action As Action) As String
+        Dim errFile As String = Path.Combine(NewTempFolder(), "stderr.txt")
+        Dim fd As Integer = open(errFile, &H241, &O644) ' O_WRONLY | O_CREAT | O_TRUNC
+        Dim saved As Integer = dup(2)
+        dup2(fd, 2)
+        Try
+            action()
+        Finally
+            dup2(saved, 2) : close(saved) : close(fd)
+        End Try
+        Return File.ReadAllText(errFile)
+    End Function
+
+    Private Shared Function FileNameOf(ByVal path As String) As String
+        Return path.Substring(path.LastIndexOfAny({"\"c, "/"c}) + 1)
+    End Function
+
+    <Fact>
+    Public Sub StartRemovesLastLogAndPressStartsWorkerThatClearsVersionFiles()
+        Dim log As String = Global.AlbeTo.My.Application.Info.DirectoryPath & ResourceStrings.GetString(-1015029565) & FileNames.LogName & ResourceStrings.GetString(-1015029557)
+        File.WriteAllText(log, "last run")
+        Dim versionFiles() As String = {TempFileManager.GetVersionDirectory() & "a.wacff", TempFileManager.GetVersionDirectory() & "b.wacff"}
+        For Each f As String In versionFiles : File.WriteAllText(f, "") : Next
+        Dim form As LauncherForm = FileNames.MainForm
+        Try
+            form.Show()
+            Assert.True(WaitFor(Function() form.Visible))
+            Assert.False(File.Exists(log))
+            GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {New MouseEventArgs(MouseButtons.Left, 1, 20, 20, 0)})
+            Assert.True(WaitFor(Function() Not versionFiles.Any(AddressOf File.Exists) AndAlso Not form.Worker.IsBusy, 10000))
+        Finally
+            form.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub VersionFolderFilesAreCreatedListedAndDeleted()
+        Dim dir As String = TempFileManager.GetVersionDirectory()
+        Directory.Delete(dir, True) ' a fresh machine: no files subfolder yet
+        dir = TempFileManager.GetVersionDirectory()
+        Dim created As String = TempFileManager.CreateUniqueFile(8)
+        Assert.True(File.Exists(created))
+        Assert.True(TempFileManager.DataFileExists(FileNameOf(created)))
+        File.WriteAllText(dir & "top.wacff", "") : File.WriteAllText(dir & "note.txt", "")
+        Assert.Equal({"top.wacff"}, TempFileManager.GetVersionFiles().Select(AddressOf FileNameOf))
+        Assert.True(TempFileManager.DeleteFileByMode(FileNameOf(created), TempFileManager.DeleteMode.fileNameOnly))
+        Assert.False(File.Exists(created))
+        Assert.Equal(0, TempFileManager.DeleteVersionFiles())
+        Assert.False(File.Exists(dir & "top.wacff"))
+        Assert.True(File.Exists(dir & "note.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub FolderFilesAreCreatedListedAndDeletedUnderCleanedName()
+        Dim folder As String = "sk" & ChrW(0) & "in" ' the invalid character is stripped: the folder is "skin"
+        Dim dir As String = TempFileManager.GetDirectoryFor("skin")
+        Directory.Delete(dir, True)
+        Dim created As String = TempFileManager.CreateUniqueFileIn(folder, 8)
+        Assert.True(File.Exists(created))
+        Assert.True(TempFileManager.ExistsInDirectory(FileNameOf(created), "skin"))
+        File.WriteAllText(dir & "top.wacff", "")
+        Assert.Equal({"top.wacff"}, TempFileManager.GetFilesFor(folder).Select(AddressOf FileNameOf))
+        Assert.True(TempFileManager.DeleteFileIn(FileNameOf(created), folder, TempFileManager.DeleteMode.fileNameOnly))
+        Assert.False(File.Exists(created))
+        Assert.Equal(0, TempFileManager.DeleteFilesIn(folder))
+        Assert.False(File.Exists(dir & "top.wacff"))
+    End Sub
+
+    <Theory>
+    <InlineData("DragWindow", 2)>
+    <InlineData("DragControl", 2)>
+    <InlineData("DragWindowArea", 17)>
+    <InlineData("DragControlArea", 12)>
+    Public Sub DragReachesUser32WithHitTestCode(ByVal route As String, ByVal code As Integer)
+        Using form As New Form
+            form.Show()
+            Dim hwnd As Integer = form.Handle.ToInt32
+            Dim err As String = NativeErrorOf(Sub()
+                                                  Select Case route
+                                                      Case "DragWindow" : WindowDrag.DragWindow(hwnd)
+                                                      Case "DragControl" : WindowDrag.DragControl(form)
+                                                      Case "DragWindowArea" : WindowDrag.DragWindowArea(hwnd, WindowDrag.HitArea.BottomRight)
+                                                      Case "DragControlArea" : WindowDrag.DragControlArea(form, WindowDrag.HitArea.Top)
+                                                  End Select
+                                              End Sub)
+            Assert.Equal("user32: ReleaseCapture()" & vbLf & "user32: SendMessageA(" & hwnd & ", 161, " & code & ")" & vbLf, err)
+        End Using
+    End Sub
+End Class
