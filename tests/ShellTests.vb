@@ -1,29 +1,5 @@
 Public Class ShellTests
 
-    Private Declare Function dup Lib "libc" (ByVal fd As Integer) As Integer
-    Private Declare Function dup2 Lib "libc" (ByVal fd As Integer, ByVal fd2 As Integer) As Integer
-    Private Declare Function creat Lib "libc" (ByVal path As String, ByVal mode As Integer) As Integer
-    Private Declare Function close Lib "libc" (ByVal fd As Integer) As Integer
-
-    ' What the user32 stand-in writes on the process's native standard error while action runs,
-    ' its lines joined with "|".
-    Private Shared Function NativeStandardError(ByVal action As Action) As String
-        Dim file As String = Path.Combine(NewTempFolder(), "stderr.txt")
-        Dim saved As Integer = dup(2)
-        Dim fd As Integer = creat(file, &O644)
-        dup2(fd, 2) : close(fd)
-        Try
-            action()
-        Finally
-            dup2(saved, 2) : close(saved)
-        End Try
-        Dim text As String = ""
-        For Each line As String In IO.File.ReadAllLines(file)
-            If line.StartsWith("user32: ") Then text &= line & "|"
-        Next
-        Return text
-    End Function
-
     Private Shared Function NewPng(ByVal width As Integer, ByVal height As Integer) As String
         Dim file As String = Path.Combine(NewTempFolder(), "picture.png")
         Using bitmap As New Bitmap(width, height)

@@ -1,25 +1,6 @@
 Imports System.Reflection
 
 Public Class StartTests
-    ' The User32 stand-in writes each call on native standard error: fd 2 is pointed at a file meanwhile.
-    Private Declare Function open Lib "libc" (ByVal path As String, ByVal flags As Integer, ByVal mode As Integer) As Integer
-    Private Declare Function dup Lib "libc" (ByVal fd As Integer) As Integer
-    Private Declare Function dup2 Lib "libc" (ByVal fd As Integer, ByVal fd2 As Integer) As Integer
-    Private Declare Function close Lib "libc" (ByVal fd As Integer) As Integer
-
-    Private Shared Function NativeErrorOf(ByVal action As Action) As String
-        Dim errFile As String = Path.Combine(NewTempFolder(), "stderr.txt")
-        Dim fd As Integer = open(errFile, &H241, &O644) ' O_WRONLY | O_CREAT | O_TRUNC
-        Dim saved As Integer = dup(2)
-        dup2(fd, 2)
-        Try
-            action()
-        Finally
-            dup2(saved, 2) : close(saved) : close(fd)
-        End Try
-        Return File.ReadAllText(errFile)
-    End Function
-
     Private Shared Function FileNameOf(ByVal path As String) As String
         Return path.Substring(path.LastIndexOfAny({"\"c, "/"c}) + 1)
     End Function
@@ -84,7 +65,7 @@ Public Class StartTests
         Using form As New Form
             form.Show()
             Dim hwnd As Integer = form.Handle.ToInt32
-            Dim err As String = NativeErrorOf(Sub()
+            Dim err As String = NativeStandardError(Sub()
                                                   Select Case route
                                                       Case "DragWindow" : WindowDrag.DragWindow(hwnd)
                                                       Case "DragControl" : WindowDrag.DragControl(form)
@@ -92,7 +73,7 @@ Public Class StartTests
                                                       Case "DragControlArea" : WindowDrag.DragControlArea(form, WindowDrag.HitArea.Top)
                                                   End Select
                                               End Sub)
-            Assert.Equal("user32: ReleaseCapture()" & vbLf & "user32: SendMessageA(" & hwnd & ", 161, " & code & ")" & vbLf, err)
+            Assert.Equal("user32: ReleaseCapture()|user32: SendMessageA(" & hwnd & ", 161, " & code & ")|", err)
         End Using
     End Sub
 End Class
