@@ -1,11 +1,4 @@
-Imports System.Reflection
-
 Public Class EffectsTests
-
-    ' Raises a control's event as the user would, through its protected On* method.
-    Private Shared Sub Raise(ByVal c As Control, ByVal name As String, Optional ByVal e As EventArgs = Nothing)
-        GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {If(e, EventArgs.Empty)})
-    End Sub
 
     Private Shared Function Mouse(ByVal b As MouseButtons, ByVal x As Integer, ByVal y As Integer) As MouseEventArgs
         Return New MouseEventArgs(b, 1, x, y, 0)

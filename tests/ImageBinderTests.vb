@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 Public Class ImageBinderTests
 
     ' A 2x2 sheet of 16x16 tiles. In SliceImage's column-by-column order: 0 red (0,0), 1 lime (0,16),
@@ -14,10 +12,6 @@ Public Class ImageBinderTests
         End Using
         Return bmp
     End Function
-
-    Private Shared Sub Raise(ByVal c As Control, ByVal name As String, ByVal e As EventArgs)
-        GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {e})
-    End Sub
 
     <Theory>
     <InlineData(ImageBinder.BindMode.Image)>

@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 Public Class SkinTests
     ' "Design;25" on a 200x120 image cuts at x 50/150 and y 30/90; the 400x240 target doubles every piece.
     Private Shared ReadOnly Pieces() As String = {"TopLeft", "TopMiddle", "TopRight", "LeftMiddle", "Center", "RightMiddle", "BottomLeft", "BottomMiddle", "BottomRight"}
@@ -95,7 +93,7 @@ Public Class SkinTests
             dialog.TopLeftBox.Text = "10;20;30;40"
             Assert.Equal(New Rectangle(10, 20, 30, 40), dialog.TopLeftCell.Bounds)
             dialog.TopLeftBox.Select(3, 2)
-            GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog.TopLeftBox, {New KeyEventArgs(Keys.Up)})
+            Raise(dialog.TopLeftBox, "OnKeyDown", New KeyEventArgs(Keys.Up))
             Assert.Equal("10;21;30;40", dialog.TopLeftBox.Text)
             Assert.Equal(21, dialog.TopLeftCell.Top)
         End Using

@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 Public Class StartTests
     Private Shared Function FileNameOf(ByVal path As String) As String
         Return path.Substring(path.LastIndexOfAny({"\"c, "/"c}) + 1)
@@ -16,7 +14,7 @@ Public Class StartTests
             form.Show()
             Assert.True(WaitFor(Function() form.Visible))
             Assert.False(File.Exists(log))
-            GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {New MouseEventArgs(MouseButtons.Left, 1, 20, 20, 0)})
+            Raise(form, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 20, 20, 0))
             Assert.True(WaitFor(Function() Not versionFiles.Any(AddressOf File.Exists) AndAlso Not form.Worker.IsBusy, 10000))
         Finally
             form.Close()

@@ -27,6 +27,11 @@ Friend Module TestHelpers
         Return text
     End Function
 
+    ' Raises a control's event as the user would, through its protected On* method.
+    Public Sub Raise(ByVal c As Control, ByVal name As String, Optional ByVal e As EventArgs = Nothing)
+        GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, New Object() {If(e, EventArgs.Empty)})
+    End Sub
+
     ''' <summary>
     ''' A fresh folder under the temp folder for one test's files.
     ''' </summary>
