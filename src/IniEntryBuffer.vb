@@ -2,8 +2,9 @@ Imports System.Collections.ObjectModel
 Imports AlbeTo.INIWriterReaderEngine
 
 ''' <summary>
-''' Collects write requests and writes them in insertion order when saved. Mode is fixed at
-''' construction, since no setter changes it.
+''' Collects write requests and writes them in insertion order when saved. SectionName is the
+''' file and KeyName the INI section that AddEntry writes to. Mode is fixed at construction, since
+''' no setter changes it, and applies to each entry's section, key and value.
 ''' </summary>
 Public NotInheritable Class IniEntryBuffer
     Private m_SectionName As String
@@ -72,14 +73,14 @@ Public NotInheritable Class IniEntryBuffer
         If m_KeyName.Trim() = String.Empty Then
             Exit Sub
         End If
-        m_Entries.Add(New IniWriteRequest(m_SectionName, m_KeyName, name, value.ToString(), m_Mode))
+        m_Entries.Add(New IniWriteRequest(m_KeyName, value.ToString(), name, m_SectionName, m_Mode))
     End Sub
 
     ''' <summary>
     ''' Puts the given section where AddEntry puts KeyName, and does not need KeyName to be set.
     ''' </summary>
     Public Sub AddEntryWithSection(ByVal section As String, ByVal name As String, ByVal value As Object)
-        m_Entries.Add(New IniWriteRequest(m_SectionName, section, name, value.ToString(), m_Mode))
+        m_Entries.Add(New IniWriteRequest(section, value.ToString(), name, m_SectionName, m_Mode))
     End Sub
 
     Public Sub Clear()

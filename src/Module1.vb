@@ -166,8 +166,8 @@ Dudu2:
         Private swriterModFunc As ConversionMode = 0
         Private sWriteResultMod As ConversionMode = 0
         ''' <summary>
-        ''' Every constructor sets all three modes to 0. Set KWriterReadFunc, SecWriterReadFunc and
-        ''' ValWriterReadFunc after construction to pick a conversion.
+        ''' The constructor with a mode sets all three modes to it; the others set them to 0. Set
+        ''' KWriterReadFunc, SecWriterReadFunc and ValWriterReadFunc to pick a conversion each.
         ''' </summary>
         Public Sub New()
             StrValeWriteResult = String.Empty : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = String.Empty : StrPathWriter = String.Empty : StrSectionWriter = String.Empty
@@ -185,7 +185,7 @@ Dudu2:
             StrValeWriteResult = ValueToWrite : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = NameOfKeyName : StrPathWriter = PathOfCfgFile : StrSectionWriter = Section
         End Sub
         Public Sub New(ByVal Section As String, ByVal ValueToWrite As String, ByVal NameOfKeyName As String, ByVal PathOfCfgFile As String, ByVal cfgFolder As ConversionMode)
-            StrValeWriteResult = ValueToWrite : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = NameOfKeyName : StrPathWriter = PathOfCfgFile : StrSectionWriter = Section
+            StrValeWriteResult = ValueToWrite : eWriterReadFunc = cfgFolder : swriterModFunc = cfgFolder : sWriteResultMod = cfgFolder : StrKeyWriter = NameOfKeyName : StrPathWriter = PathOfCfgFile : StrSectionWriter = Section
         End Sub
         Property INIvaluetowriteK() As String
             Get

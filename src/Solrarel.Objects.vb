@@ -119,12 +119,16 @@ Partial Public NotInheritable Class FadeController
             For i = index To fadeInTimers.Length - 2
                 fadeInTimers(i) = fadeInTimers(i + 1)
                 fadeInSteps(i) = fadeInSteps(i + 1)
+                Dim moved As TimerState = fadeInTimers(i).Tag
+                moved.Index = i
+                fadeInTimers(i).Tag = moved
             Next
 
-            RemoveHandler fadeInTimers(index).Tick, AddressOf FadeInTick
+            RemoveHandler DirectCast(sender, Windows.Forms.Timer).Tick, AddressOf FadeInTick
+            sender.Stop()
 
             ReDim Preserve fadeInTimers(fadeInTimers.Length - 2)
-            ReDim Preserve fadeInSteps(fadeInTimers.Length - 2)
+            ReDim Preserve fadeInSteps(fadeInSteps.Length - 2)
         End If
     End Sub
 
@@ -180,12 +184,16 @@ Partial Public NotInheritable Class FadeController
             For i = index To fadeOutTimers.Length - 2
                 fadeOutTimers(i) = fadeOutTimers(i + 1)
                 fadeOutSteps(i) = fadeOutSteps(i + 1)
+                Dim moved As TimerState = fadeOutTimers(i).Tag
+                moved.Index = i
+                fadeOutTimers(i).Tag = moved
             Next
 
-            RemoveHandler fadeOutTimers(index).Tick, AddressOf FadeOutTick
+            RemoveHandler DirectCast(sender, Windows.Forms.Timer).Tick, AddressOf FadeOutTick
+            sender.Stop()
 
             ReDim Preserve fadeOutTimers(fadeOutTimers.Length - 2)
-            ReDim Preserve fadeOutSteps(fadeOutTimers.Length - 2)
+            ReDim Preserve fadeOutSteps(fadeOutSteps.Length - 2)
 
             ' The form is hidden only after the callback has run.
             sender.Tag.Target.Hide()

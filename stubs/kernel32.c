@@ -121,6 +121,7 @@ static uint32_t put(char *buf, uint32_t size, const char *s, size_t n)
  */
 uint32_t GetPrivateProfileStringA(char *app, char *key, char *def, char *buf, uint32_t size, const char *file)
 {
+    if (!file) return 0;
     char *path = unix_path(file), *text = load(path);
     const char *p = text, *s, *e, *k, *v = NULL;
     uint32_t n;
@@ -153,10 +154,11 @@ uint32_t GetPrivateProfileStringA(char *app, char *key, char *def, char *buf, ui
 /*
  * Sets key in section app to value, making the file, the section or the key as needed; a new key
  * goes after the last line of its section. A null value deletes the key, a null key deletes the
- * section, and a null app changes nothing. The file is written back as a whole.
+ * section, and a null app or file changes nothing. The file is written back as a whole.
  */
 int32_t WritePrivateProfileStringA(char *app, char *key, char *value, const char *file)
 {
+    if (!file) return 0;
     char *path = unix_path(file), *text = load(path), *out, *kv;
     const char *p = text, *start, *s, *e, *k;
     size_t o = 0, ins = 0, n;

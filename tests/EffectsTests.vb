@@ -142,6 +142,25 @@ Public Class EffectsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub OverlappingFadesEachFinishOnce()
+        ' Two fades share one controller; the first started finishes first, the other is moved down a slot.
+        Using a As New Form, b As New Form
+            a.Show() : b.Show()
+            Dim fc As New FadeController, calls(3) As Integer
+            fc.StartFadeIn(a, Sub(s, e) calls(0) += 1, FadeController.FadeDuration.Fast)
+            fc.StartFadeIn(b, Sub(s, e) calls(1) += 1, FadeController.FadeDuration.Slow)
+            Assert.True(WaitFor(Function() calls(1) > 0, 10000))
+            Assert.True(a.Opacity = 1 And b.Opacity = 1)
+            fc.StartFadeOut(a, Sub(s, e) calls(2) += 1, FadeController.FadeDuration.Fast)
+            fc.StartFadeOut(b, Sub(s, e) calls(3) += 1, FadeController.FadeDuration.Slow)
+            Assert.True(WaitFor(Function() calls(3) > 0, 10000))
+            WaitFor(Function() False, 300)
+            Assert.Equal({1, 1, 1, 1}, calls)
+            Assert.True(Not a.Visible And Not b.Visible And a.Opacity = 0 And b.Opacity = 0)
+        End Using
+    End Sub
+
     <Theory>
     <InlineData(0.2, -0.3)>
     <InlineData(1.0, 0.3)>

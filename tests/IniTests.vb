@@ -73,26 +73,36 @@ Public Class IniTests
 
     <Fact>
     Public Sub IniEntryBufferSavesItsEntries()
-        ' Each entry lands in the file its value names, under the buffer's section, keyed by its
-        ' name and holding KeyName, or the section that AddEntryWithSection was given.
+        ' The buffer's first field names the file, its second the section AddEntry writes to.
         Dim folder As String = NewTempFolder()
         Dim ini As String = Path.Combine(folder, "a.ini"), other As String = Path.Combine(folder, "b.ini")
-        Dim buffer As New IniEntryBuffer("Layout", "Big")
-        buffer.AddEntry("Width", ini)
-        buffer.AddEntryWithSection("Top", "Height", ini)
+        Dim buffer As New IniEntryBuffer(ini, "Video")
+        buffer.AddEntry("Width", "800")
+        buffer.AddEntryWithSection("Audio", "Volume", 7)
         buffer.SaveEntries(True)
-        Assert.Equal({"[Layout]", "Width=Big", "Height=Top"}, File.ReadAllLines(ini))
-        Assert.Equal("Big", ReadIniEntry(New IniReadRequest("Layout", "Width", ini)))
+        Assert.Equal("800", ReadIniEntry(New IniReadRequest("Video", "Width", ini)))
+        Assert.Equal("7", ReadIniEntry(New IniReadRequest("Audio", "Volume", ini)))
+
+        ' A Mask buffer masks section, key and value; a Mask read gives them back.
+        Dim masked As New IniEntryBuffer(other, "Video", ConversionMode.Mask)
+        masked.AddEntry("Width", "800")
+        masked.SaveEntries(False)
+        Assert.DoesNotContain("Width", File.ReadAllText(other))
+        Dim request As New IniReadRequest("Video", "Width", other)
+        request.ReadInputFunc = ConversionMode.Mask : request.ReadInputSec = ConversionMode.Mask : request.ReadResultMod = ConversionMode.Mask
+        Assert.Equal("800", ReadIniEntry(request))
 
         ' Nothing is left to write after a save that clears, after Clear, or while KeyName is blank.
-        File.Delete(ini)
+        File.Delete(ini) : File.Delete(other)
         buffer.SaveEntries(False)
-        buffer.AddEntry("Depth", other)
-        buffer.Clear()
+        masked.Clear()
+        masked.SaveEntries(False)
         buffer.KeyName = " "
-        buffer.AddEntry("Depth", other)
+        buffer.AddEntry("Depth", "1")
         buffer.SaveEntries(False)
         Assert.False(File.Exists(ini) Or File.Exists(other))
+        ' A document never loaded or saved has no file: Save writes nothing.
+        Call New IniDocument().Save()
     End Sub
 
 End Class
