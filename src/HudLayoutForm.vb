@@ -38,16 +38,17 @@ eh:
         Dim sSelStart, sSelLength As Integer
         sSelStart = CType(sender, TextBox).SelectionStart
         If e.KeyCode = Keys.Up Then
-            sSelLength = CType(sender, TextBox).SelectionLength + 3
+            sSelLength = Len(CStr(CType(sender, TextBox).SelectedText + 1))
             ' A string plus a number adds numerically, so a digit run must be selected. An empty
             ' or non-numeric selection raises an error and nothing changes.
             CType(sender, TextBox).SelectedText = CType(sender, TextBox).SelectedText + 1
         End If
         If e.KeyCode = Keys.Down Then
-            sSelLength = CType(sender, TextBox).SelectionLength + 1
+            sSelLength = Len(CStr(CType(sender, TextBox).SelectedText - 1))
             CType(sender, TextBox).SelectedText = CType(sender, TextBox).SelectedText - 1
         End If
-        ' Setting SelectedText moves the caret, so the old position is restored.
+        ' Setting SelectedText moves the caret, so the old position is restored and the new number
+        ' selected.
         CType(sender, TextBox).SelectionStart = sSelStart
         CType(sender, TextBox).SelectionLength = sSelLength
 eh:

@@ -78,9 +78,9 @@ Partial Public NotInheritable Class ImageBinder
             ' CallByName sets the property by name at run time, so a target without that writable
             ' property fails only here.
             If mode = BindMode.Image Then
-                CallByName(boundObject, ResourceStrings.GetString(-1015029076), CallType.Set, pressedImage)
+                CallByName(boundObject, ResourceStrings.GetString(-1015029076), CallType.Set, normalImage)
             Else
-                CallByName(boundObject, ResourceStrings.GetString(-1015029118), CallType.Set, pressedImage)
+                CallByName(boundObject, ResourceStrings.GetString(-1015029118), CallType.Set, normalImage)
             End If
         End With
     End Sub

@@ -33,6 +33,7 @@ Public NotInheritable Class ImageTools
                     New Rectangle(0, 0, sliceSize.Width, sliceSize.Height),
                     New Rectangle(x * sliceSize.Width, y * sliceSize.Height, sliceSize.Width, sliceSize.Height),
                     GraphicsUnit.Pixel)
+                g.Dispose()
                 index += 1
             Next
         Next
@@ -43,7 +44,8 @@ Public NotInheritable Class ImageTools
             result = Nothing
         End If
 
-        ' g stays Nothing when no tile was drawn, so this check is needed.
+        ' g stays Nothing when no tile was drawn, so this check is needed. Disposing the last tile's
+        ' g again does nothing.
         If Not g Is Nothing Then
             g.Dispose()
             g = Nothing
@@ -68,6 +70,7 @@ Public NotInheritable Class ImageTools
             New Rectangle(0, 0, destWidth, destHeight),
             New Rectangle(x, y, destWidth, destHeight),
             GraphicsUnit.Pixel)
+        _graphics.Dispose()
 
         CropImage = _bitmap
     End Function
@@ -99,7 +102,8 @@ Public NotInheritable Class ImageTools
         c3 = CType(img, Bitmap).GetPixel(0, h - 1)
         c4 = CType(img, Bitmap).GetPixel(0, 0)
 
-        g.FillRectangle(New Pen(c).Brush, 0, 0, w, h)
+        Using p As New Pen(c), b As Brush = p.Brush : g.FillRectangle(b, 0, 0, w, h) : End Using
+        g.Dispose()
 
         ' The corners are sampled before the fill. The first transparent one, checked top-right,
         ' bottom-right, bottom-left, top-left, picks the corner whose filled colour is then made

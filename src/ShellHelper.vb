@@ -14,13 +14,12 @@ Partial Public NotInheritable Class ShellHelper
         Select Case action
             Case PowerAction.Lock
                 LockWorkStation()
-                ExitWindowsEx(4, reserved)
             Case PowerAction.ShutDown
                 ExitWindowsEx(1, reserved)
-                ExitWindowsEx(4, reserved)
+                ExitWindowsEx(1 Or 4, reserved)
             Case PowerAction.Restart
                 ExitWindowsEx(2, reserved)
-                ExitWindowsEx(4, reserved)
+                ExitWindowsEx(2 Or 4, reserved)
         End Select
     End Sub
 
@@ -189,22 +188,30 @@ Partial Public NotInheritable Class ShellHelper
     End Function
 
     ''' <summary>
-    ''' Image.FromFile keeps its file locked while the image lives, so loading a temp copy leaves
-    ''' the source free to change or delete.
+    ''' Image.FromFile keeps its file locked while the image lives, so the image is read into
+    ''' memory from a temp copy, which is then deleted: the source stays free to change or delete.
     ''' </summary>
     Public Shared Function LoadImageCopy(ByVal file As String) As Image
         Dim tempFile As String = FileIO.FileSystem.GetTempFileName()
-        ' GetTempFileName has already created an empty file, so overwrite must be True or the copy
-        ' fails.
-        FileIO.FileSystem.CopyFile(file, tempFile, True)
-        Return Image.FromFile(tempFile)
+        Try
+            ' GetTempFileName has already created an empty file, so overwrite must be True or the copy
+            ' fails.
+            FileIO.FileSystem.CopyFile(file, tempFile, True)
+            Return Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(tempFile)))
+        Finally
+            IO.File.Delete(tempFile)
+        End Try
     End Function
 
     Public Shared Function LoadBitmapCopy(ByVal file As String) As Bitmap
         Dim tempFile As String = FileIO.FileSystem.GetTempFileName()
-        FileIO.FileSystem.CopyFile(file, tempFile, True)
-        ' A file that loads as a metafile is not a Bitmap, and this cast throws.
-        Return CType(Image.FromFile(tempFile), Bitmap)
+        Try
+            FileIO.FileSystem.CopyFile(file, tempFile, True)
+            ' A file that loads as a metafile is not a Bitmap, and this cast throws.
+            Return CType(Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(tempFile))), Bitmap)
+        Finally
+            IO.File.Delete(tempFile)
+        End Try
     End Function
 
     ''' <summary>

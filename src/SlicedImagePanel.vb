@@ -315,19 +315,20 @@ Partial Public NotInheritable Class SlicedImagePanel
         End Get
         Set(ByVal val As Integer)
             If val = 99 Then
-                Dim idk As New HudLayoutForm
-                laddAll(idk, "Minimum")
+                Using idk As New HudLayoutForm
+                    laddAll(idk, "Minimum")
 
-                ' Cancel discards whatever was typed in the boxes, and the source rectangles stay
-                ' as they were.
-                If idk.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
-                    Exit Property
-                End If
+                    ' Cancel discards whatever was typed in the boxes, and the source rectangles stay
+                    ' as they were.
+                    If idk.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+                        Exit Property
+                    End If
 
-                apply(idk, "Minimum")
+                    apply(idk, "Minimum")
 
-                'update
-                _targetControl.Invalidate()
+                    'update
+                    _targetControl.Invalidate()
+                End Using
             End If
         End Set
     End Property
@@ -339,19 +340,20 @@ Partial Public NotInheritable Class SlicedImagePanel
         Set(ByVal val As Integer)
             'tricks the designer
             If val = 99 Then
-                Dim idk As New HudLayoutForm
-                laddAll(idk, "Maximum")
+                Using idk As New HudLayoutForm
+                    laddAll(idk, "Maximum")
 
-                ' Cancel discards whatever was typed in the boxes, and the target rectangles stay
-                ' as they were.
-                If idk.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
-                    Exit Property
-                End If
+                    ' Cancel discards whatever was typed in the boxes, and the target rectangles stay
+                    ' as they were.
+                    If idk.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+                        Exit Property
+                    End If
 
-                apply(idk, "Maximum")
+                    apply(idk, "Maximum")
 
-                'update
-                _targetControl.Invalidate()
+                    'update
+                    _targetControl.Invalidate()
+                End Using
             End If
         End Set
     End Property
@@ -392,7 +394,7 @@ Partial Public NotInheritable Class SlicedImagePanel
                 arr = .TopLeftBox.Text.Split(";"c)
                 SourceTopLeft = New Rectangle(CInt(arr(0)), CInt(arr(1)), CInt(arr(2)), CInt(arr(3)))
 
-                RemoveHandler .Paint, AddressOf paintpoints
+                RemoveHandler .Canvas.Paint, AddressOf paintpoints
             End With
         ElseIf clicked = "Maximum" Then
             With SF
@@ -423,7 +425,7 @@ Partial Public NotInheritable Class SlicedImagePanel
                 arr = .TopLeftBox.Text.Split(";"c)
                 TargetTopLeft = New Rectangle(CInt(arr(0)), CInt(arr(1)), CInt(arr(2)), CInt(arr(3)))
 
-                RemoveHandler .Paint, AddressOf paintpoints
+                RemoveHandler .Canvas.Paint, AddressOf paintpoints
             End With
         End If
     End Sub

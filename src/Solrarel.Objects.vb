@@ -251,6 +251,8 @@ Partial Public NotInheritable Class FadeController
         opacityTarget = targetOpacity
         ' No timer is created when the form already has the target opacity.
         If opacityForm.Opacity = targetOpacity Then Exit Sub
+        ' A timer of an earlier animation still running is stopped first, so only one ticks.
+        If opacityTimer IsNot Nothing Then opacityTimer.Stop() : RemoveHandler opacityTimer.Tick, AddressOf OpacityTick : opacityTimer.Dispose()
         opacityTimer = New Windows.Forms.Timer
         AddHandler opacityTimer.Tick, AddressOf OpacityTick
         opacityTimer.Interval = 1

@@ -4,11 +4,11 @@ Imports System.Math
     Public Shared KeyHardEncode As Int16
 
     Public Function MeasureTextWidth(ByVal Data As String, ByVal Font As Font) As Integer
-        Return Drawing.Graphics.FromHwnd(0).MeasureString(Data, Font).Width
+        Using g As Graphics = Drawing.Graphics.FromHwnd(0) : Return g.MeasureString(Data, Font).Width : End Using
     End Function
 
     Public Function MeasureTextHeight(ByVal Data As String, ByVal Font As Font) As Integer
-        Return Drawing.Graphics.FromHwnd(0).MeasureString(Data, Font).Height
+        Using g As Graphics = Drawing.Graphics.FromHwnd(0) : Return g.MeasureString(Data, Font).Height : End Using
     End Function
 
     Public Function TruncateToWidth(ByVal Data As String, ByVal Font As Font, ByVal Width As Integer) As String
@@ -23,7 +23,7 @@ Imports System.Math
 
     Public Function FormatBytes(ByVal Data As Double, ByVal SourceMeasurement As FileSizeMeasurement, ByVal NewMeasurement As FileSizeMeasurement, ByVal AddMeasurement As Boolean) As String
         Dim Result As Double = Data * 1024 ^ SourceMeasurement / 1024 ^ NewMeasurement
-        If Result.ToString.Length > 4 Then Result = Left(Result.ToString, 4)
+        If Result.ToString.Length > 4 Then Result = Left(Result.ToString("F15"), Max(4, Fix(Result).ToString("F0").Length))
         If AddMeasurement Then
             Dim mAdd As String = String.Empty
             Select Case NewMeasurement
@@ -79,7 +79,7 @@ Imports System.Math
         Else
             sh = sh & Separator
         End If
-        If sm = "00" And sh = "00" Then
+        If sm = "00" And sh = String.Empty Then
             sm = String.Empty
         Else
             sm = sm & Separator
@@ -91,7 +91,7 @@ Incorrect:
 
     Public Function ReplaceFirstOccurrence(ByRef All As String, ByRef Old As String, ByRef [New] As String) As String
         On Error GoTo Not_found
-        Dim Length_All As Int16, Pos As Int16, Length_Old As Int16, Pos2 As Int16, First As String, EndPart As Int16
+        Dim Length_All As Integer, Pos As Integer, Length_Old As Integer, Pos2 As Integer, First As String, EndPart As Integer
         Length_All = Len(All)
         Pos = InStr(1, All, Old, CompareMethod.Text)
         If Pos <= 0 Then

@@ -12,18 +12,18 @@ Option Explicit On
 
 	Private Structure AppBarData
 		Dim CbSize As Integer
-		Dim WindowHandle As Integer
+		Dim WindowHandle As IntPtr
 		Dim CallbackMessage As Integer
 		Dim Edge As Integer
 		Dim Rect As TaskbarController.NativeRect
-		Dim LParam As Integer
+		Dim LParam As IntPtr
 	End Structure
 
 	Private Declare Function SHAppBarMessage Lib "shell32.dll" Alias "SHAppBarMessage" (ByVal dwMessage As Integer, ByRef pData As TaskbarController.AppBarData) As Integer
 
 	Private Declare Function SetWindowPos Lib "user32" Alias "SetWindowPos" (ByVal hwnd As Integer, ByVal hWndInsertAfter As Integer, ByVal X As Integer, ByVal Y As Integer, ByVal cx As Integer, ByVal cy As Integer, ByVal wFlags As Integer) As Integer
 
-	Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As Integer
+	Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
 
 	Private Function TaskBarAutoHide() As Short
 		Dim Long_ABD As TaskbarController.AppBarData 'Appbardata structure
@@ -32,7 +32,7 @@ Option Explicit On
 
 	End Function
 
-	Private Function FindTaskbarWindow() As Integer
+	Private Function FindTaskbarWindow() As IntPtr
 		Dim className As String = ResourceStrings.GetString(-1015024641)
 		Dim windowName As String = String.Empty
 
@@ -40,13 +40,13 @@ Option Explicit On
 
 	End Function
 
-	Private Sub SetTaskbarState(ByRef windowHandle As Integer, ByRef state As Integer)
+	Private Sub SetTaskbarState(ByRef windowHandle As IntPtr, ByRef state As Integer)
 		Dim Long_ABD As TaskbarController.AppBarData 'Appbardata structure
 		Dim Short_Return As Integer
 
-		Long_ABD.CbSize = Len(Long_ABD)
+		Long_ABD.CbSize = Runtime.InteropServices.Marshal.SizeOf(Long_ABD)
 		Long_ABD.WindowHandle = windowHandle
-		Long_ABD.LParam = state
+		Long_ABD.LParam = New IntPtr(state)
 
 		Short_Return = TaskbarController.SHAppBarMessage(10, Long_ABD)
 

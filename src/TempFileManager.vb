@@ -24,9 +24,9 @@ Partial Public NotInheritable Class TempFileManager
         GetVersionDirectory = dirPath
     End Function
     Public Shared Function GetVersionFiles() As ObjectModel.ReadOnlyCollection(Of String)
-        ' Lists only the top level of the version folder and only *.wacff files, not the files
-        ' subfolder.
-        GetVersionFiles = FileIO.FileSystem.GetFiles(GetVersionDirectory(), FileIO.SearchOption.SearchTopLevelOnly, New String() {"*.wacff"})
+        ' Lists only *.wacff files, in the version folder and the folders below it, among them the
+        ' files subfolder where CreateUniqueFile makes them.
+        GetVersionFiles = FileIO.FileSystem.GetFiles(GetVersionDirectory(), FileIO.SearchOption.SearchAllSubDirectories, New String() {"*.wacff"})
     End Function
     Public Shared Function CreateUniqueFile(ByVal length As Byte) As String
         Dim rng As New Random
@@ -34,7 +34,7 @@ Partial Public NotInheritable Class TempFileManager
         ' limit.
         Do
             CreateUniqueFile = ""
-            For i As Byte = 1 To length : CreateUniqueFile &= Hex(rng.Next(0, 16 + 1)) : Next : CreateUniqueFile &= ".wacff"
+            For i As Byte = 1 To length : CreateUniqueFile &= Hex(rng.Next(0, 16)) : Next : CreateUniqueFile &= ".wacff"
         Loop While (DataFileExists(CreateUniqueFile))
         CreateUniqueFile = GetVersionDirectory() & "\files\" & CreateUniqueFile
         EnsureDirectory(GetVersionDirectory() & "\files\")
@@ -60,7 +60,7 @@ Partial Public NotInheritable Class TempFileManager
         DeleteVersionFiles = 0
         For Each filePath As String In files
             ' Returns 0 when every listed file was removed.
-            DeleteVersionFiles += Int(Not DeleteFileByMode(filePath, DeleteMode.includingSubFiles))
+            DeleteVersionFiles += If(DeleteFileByMode(filePath, DeleteMode.includingSubFiles), 0, 1)
         Next
     End Function
     Public Shared Function ExistsInDirectory(ByVal fileName As String, ByVal folderName As String) As Boolean
@@ -70,19 +70,19 @@ Partial Public NotInheritable Class TempFileManager
         ' Strips characters that are invalid in a path so the folder name cannot break the
         ' combined path.
         RemoveInvalidPathChars(folderName)
-        GetDirectoryFor = GetVersionDirectory() & "\WelretoAC\" & AppHost.Application.Info.Version.ToString & "\" & folderName & "\"
+        GetDirectoryFor = GetVersionDirectory() & folderName & "\"
         EnsureDirectory(GetDirectoryFor)
     End Function
     Public Shared Function GetFilesFor(ByVal folderName As String) As ObjectModel.ReadOnlyCollection(Of String)
         RemoveInvalidPathChars(folderName)
-        GetFilesFor = FileIO.FileSystem.GetFiles(GetDirectoryFor(folderName), FileIO.SearchOption.SearchTopLevelOnly, New String() {"*.wacff"})
+        GetFilesFor = FileIO.FileSystem.GetFiles(GetDirectoryFor(folderName), FileIO.SearchOption.SearchAllSubDirectories, New String() {"*.wacff"})
     End Function
     Public Shared Function CreateUniqueFileIn(ByVal folderName As String, ByVal length As Byte) As String
         Dim rng As New Random
         RemoveInvalidPathChars(folderName)
         Do
             CreateUniqueFileIn = ""
-            For i As Byte = 1 To length : CreateUniqueFileIn &= Hex(rng.Next(0, 16 + 1)) : Next : CreateUniqueFileIn &= ".wacff"
+            For i As Byte = 1 To length : CreateUniqueFileIn &= Hex(rng.Next(0, 16)) : Next : CreateUniqueFileIn &= ".wacff"
         Loop While (ExistsInDirectory(CreateUniqueFileIn, folderName))
         CreateUniqueFileIn = GetDirectoryFor(folderName) & "\files\" & CreateUniqueFileIn
         EnsureDirectory(GetDirectoryFor(folderName) & "\files\")
@@ -102,7 +102,7 @@ Partial Public NotInheritable Class TempFileManager
         Dim files As ObjectModel.ReadOnlyCollection(Of String) = GetFilesFor(folderName)
         DeleteFilesIn = 0
         For Each filePath As String In files
-            DeleteFilesIn += Int(Not DeleteFileIn(filePath, folderName, DeleteMode.includingSubFiles))
+            DeleteFilesIn += If(DeleteFileIn(filePath, folderName, DeleteMode.includingSubFiles), 0, 1)
         Next
     End Function
 End Class

@@ -116,7 +116,7 @@ int32_t GetWindow(int32_t hwnd, int32_t cmd)
     }
     end();
     if (list) XFree(list);
-    return (int32_t)found;
+    return (intptr_t)found;
 }
 
 int32_t GetWindowTextA(int32_t hwnd, char *buf, int32_t max)
@@ -145,7 +145,7 @@ int32_t GetClassNameA(int32_t hwnd, char *buf, int32_t max)
 }
 
 /* The first top-level window whose class and text match, case aside; a null one matches any. */
-int32_t FindWindowA(const char *klass, const char *name)
+intptr_t FindWindowA(const char *klass, const char *name)
 {
     Window parent, *list, found = 0;
     unsigned int n;
@@ -161,5 +161,5 @@ int32_t FindWindowA(const char *klass, const char *name)
             found = list[n];
     }
     if (list) XFree(list);
-    return (int32_t)found;
+    return (intptr_t)found;
 }

@@ -10,9 +10,9 @@ Public Class ShellTests
     End Function
 
     <Theory>
-    <InlineData(ShellHelper.PowerAction.Lock, "user32: LockWorkStation()|user32: ExitWindowsEx(4, 0)|")>
-    <InlineData(ShellHelper.PowerAction.ShutDown, "user32: ExitWindowsEx(1, 0)|user32: ExitWindowsEx(4, 0)|")>
-    <InlineData(ShellHelper.PowerAction.Restart, "user32: ExitWindowsEx(2, 0)|user32: ExitWindowsEx(4, 0)|")>
+    <InlineData(ShellHelper.PowerAction.Lock, "user32: LockWorkStation()|")>
+    <InlineData(ShellHelper.PowerAction.ShutDown, "user32: ExitWindowsEx(1, 0)|user32: ExitWindowsEx(5, 0)|")>
+    <InlineData(ShellHelper.PowerAction.Restart, "user32: ExitWindowsEx(2, 0)|user32: ExitWindowsEx(6, 0)|")>
     Public Sub PerformPowerActionMakesItsCalls(ByVal action As ShellHelper.PowerAction, ByVal calls As String)
         Assert.Equal(calls, NativeStandardError(Sub() ShellHelper.PerformPowerAction(action)))
     End Sub
@@ -73,11 +73,14 @@ Public Class ShellTests
     <Fact>
     Public Sub ImageCopiesLeaveTheSourceFree()
         Dim file As String = NewPng(3, 2)
+        Dim tempFiles As Func(Of Integer) = Function() Directory.GetFiles(Path.GetTempPath(), "tmp*.tmp").Length
+        Dim before As Integer = tempFiles()
         Using image As Image = ShellHelper.LoadImageCopy(file), bitmap As Bitmap = ShellHelper.LoadBitmapCopy(file)
             IO.File.Delete(file)
             Assert.False(IO.File.Exists(file))
             Assert.Equal(New Size(3, 2), image.Size)
             Assert.Equal(Color.Red.ToArgb(), bitmap.GetPixel(1, 1).ToArgb())
+            Assert.Equal(before, tempFiles()) ' the temp copies are gone
         End Using
     End Sub
 

@@ -87,7 +87,7 @@ Public Class SkinTests
     End Sub
 
     <Fact>
-    Public Sub TypedBoxMovesItsCellAndUpAddsOneToSelectedNumber()
+    Public Sub TypedBoxMovesItsCellAndUpDownStepTheSelectedNumber()
         Using dialog As New HudLayoutForm
             dialog.Show()
             dialog.TopLeftBox.Text = "10;20;30;40"
@@ -96,6 +96,12 @@ Public Class SkinTests
             Raise(dialog.TopLeftBox, "OnKeyDown", New KeyEventArgs(Keys.Up))
             Assert.Equal("10;21;30;40", dialog.TopLeftBox.Text)
             Assert.Equal(21, dialog.TopLeftCell.Top)
+            ' The new number stays selected, so the next presses step it again.
+            Raise(dialog.TopLeftBox, "OnKeyDown", New KeyEventArgs(Keys.Up))
+            Raise(dialog.TopLeftBox, "OnKeyDown", New KeyEventArgs(Keys.Down))
+            Raise(dialog.TopLeftBox, "OnKeyDown", New KeyEventArgs(Keys.Down))
+            Assert.Equal("10;20;30;40", dialog.TopLeftBox.Text)
+            Assert.Equal("20", dialog.TopLeftBox.SelectedText)
         End Using
     End Sub
 

@@ -7,8 +7,7 @@ Public Class StartTests
     Public Sub StartRemovesLastLogAndPressStartsWorkerThatClearsVersionFiles()
         Dim log As String = Global.AlbeTo.My.Application.Info.DirectoryPath & ResourceStrings.GetString(-1015029565) & FileNames.LogName & ResourceStrings.GetString(-1015029557)
         File.WriteAllText(log, "last run")
-        Dim versionFiles() As String = {TempFileManager.GetVersionDirectory() & "a.wacff", TempFileManager.GetVersionDirectory() & "b.wacff"}
-        For Each f As String In versionFiles : File.WriteAllText(f, "") : Next
+        Dim versionFiles() As String = {TempFileManager.CreateUniqueFile(8), TempFileManager.CreateUniqueFile(8)}
         Dim form As LauncherForm = FileNames.MainForm
         Try
             form.Show()
@@ -23,35 +22,33 @@ Public Class StartTests
 
     <Fact>
     Public Sub VersionFolderFilesAreCreatedListedAndDeleted()
-        Dim dir As String = TempFileManager.GetVersionDirectory()
-        Directory.Delete(dir, True) ' a fresh machine: no files subfolder yet
-        dir = TempFileManager.GetVersionDirectory()
+        Directory.Delete(TempFileManager.GetVersionDirectory(), True) ' a fresh machine: no files subfolder yet
         Dim created As String = TempFileManager.CreateUniqueFile(8)
         Assert.True(File.Exists(created))
         Assert.True(TempFileManager.DataFileExists(FileNameOf(created)))
-        File.WriteAllText(dir & "top.wacff", "") : File.WriteAllText(dir & "note.txt", "")
-        Assert.Equal({"top.wacff"}, TempFileManager.GetVersionFiles().Select(AddressOf FileNameOf))
         Assert.True(TempFileManager.DeleteFileByMode(FileNameOf(created), TempFileManager.DeleteMode.fileNameOnly))
         Assert.False(File.Exists(created))
+        created = TempFileManager.CreateUniqueFile(8)
+        File.WriteAllText(created & ".txt", "")
+        Assert.Equal({FileNameOf(created)}, TempFileManager.GetVersionFiles().Select(AddressOf FileNameOf))
         Assert.Equal(0, TempFileManager.DeleteVersionFiles())
-        Assert.False(File.Exists(dir & "top.wacff"))
-        Assert.True(File.Exists(dir & "note.txt"))
+        Assert.False(File.Exists(created))
+        Assert.True(File.Exists(created & ".txt"))
     End Sub
 
     <Fact>
     Public Sub FolderFilesAreCreatedListedAndDeletedUnderCleanedName()
         Dim folder As String = "sk" & ChrW(0) & "in" ' the invalid character is stripped: the folder is "skin"
-        Dim dir As String = TempFileManager.GetDirectoryFor("skin")
-        Directory.Delete(dir, True)
+        Directory.Delete(TempFileManager.GetDirectoryFor("skin"), True)
         Dim created As String = TempFileManager.CreateUniqueFileIn(folder, 8)
         Assert.True(File.Exists(created))
         Assert.True(TempFileManager.ExistsInDirectory(FileNameOf(created), "skin"))
-        File.WriteAllText(dir & "top.wacff", "")
-        Assert.Equal({"top.wacff"}, TempFileManager.GetFilesFor(folder).Select(AddressOf FileNameOf))
         Assert.True(TempFileManager.DeleteFileIn(FileNameOf(created), folder, TempFileManager.DeleteMode.fileNameOnly))
         Assert.False(File.Exists(created))
+        created = TempFileManager.CreateUniqueFileIn(folder, 8)
+        Assert.Equal({FileNameOf(created)}, TempFileManager.GetFilesFor(folder).Select(AddressOf FileNameOf))
         Assert.Equal(0, TempFileManager.DeleteFilesIn(folder))
-        Assert.False(File.Exists(dir & "top.wacff"))
+        Assert.False(File.Exists(created))
     End Sub
 
     <Theory>

@@ -25,6 +25,7 @@ Public Class TextTests
     <InlineData(1536, FileSizeMeasurement.B, FileSizeMeasurement.kB, True, "1.5 kB")>
     <InlineData(1000, FileSizeMeasurement.B, FileSizeMeasurement.kB, True, "0.97 kB")>
     <InlineData(3, FileSizeMeasurement.GB, FileSizeMeasurement.MB, False, "3072")>
+    <InlineData(12345, FileSizeMeasurement.B, FileSizeMeasurement.B, True, "12345 B")>
     Public Sub FormatBytesConvertsAndCutsToFourCharacters(ByVal data As Double, ByVal source As FileSizeMeasurement, ByVal target As FileSizeMeasurement, ByVal unit As Boolean, ByVal expected As String)
         Assert.Equal(expected, engine.FormatBytes(data, source, target, unit))
     End Sub
@@ -32,8 +33,8 @@ Public Class TextTests
     <Theory>
     <InlineData(3725, "01:02:05")>
     <InlineData(65, "01:05")>
-    <InlineData(5, "00:05")>
-    Public Sub FormatSecondsAsTimeDropsOnlyZeroHours(ByVal seconds As Integer, ByVal expected As String)
+    <InlineData(5, "05")>
+    Public Sub FormatSecondsAsTimeDropsZeroHoursAndMinutes(ByVal seconds As Integer, ByVal expected As String)
         Assert.Equal(expected, engine.FormatSecondsAsTime(seconds, ":"))
     End Sub
 
