@@ -19,7 +19,7 @@ Partial Public NotInheritable Class TempFileManager
         DataFileExists = FileIO.FileSystem.FileExists(GetVersionDirectory() & "\files\" & fileName)
     End Function
     Public Shared Function GetVersionDirectory() As String
-        Dim dirPath As String = GetTempDirectory() & "\WelretoAC\" & AppHost.Application.Info.Version.ToString & "\"
+        Dim dirPath As String = GetTempDirectory() & "\WelretoAC\" & My.Application.Info.Version.ToString & "\"
         EnsureDirectory(dirPath)
         GetVersionDirectory = dirPath
     End Function

@@ -12,7 +12,7 @@ Partial Public NotInheritable Class WindowDrag
     End Sub
     Public Shared Sub DragOrStartWorker()
         Dim helpers As New ThreadHelpers
-        If helpers.Equals(AppHost.Application) Then
+        If helpers.Equals(My.Application) Then
             DragWindow(New IntPtr(0).ToInt32)
         Else
             ' RunWorkerAsync throws if the worker is already busy.
