@@ -58,14 +58,14 @@ eh:
         If SaveDialog.ShowDialog = DialogResult.Cancel Then Exit Sub
         Dim menu As New INIWriterReaderEngine
         Dim cw As IniWriteRequest = New IniWriteRequest
-        cw.PathWhereTheININame = SaveDialog.FileName
-        cw.KWriterReadFunc = ConversionMode.Version : cw.SecWriterReadFunc = ConversionMode.Version : cw.ValWriterReadFunc = ConversionMode.Version
-        cw.INIvaluetowriteSec = "Welreto Anti-Cheat Launcher"
+        cw.FileName = SaveDialog.FileName
+        cw.PropertyMode = ConversionMode.Version : cw.SectionMode = ConversionMode.Version : cw.ValueMode = ConversionMode.Version
+        cw.Section = "Welreto Anti-Cheat Launcher"
         For i As Integer = 0 To Me.Controls.Count - 1
             ' Only the nine "Txt" boxes are written, each keyed by its Name.
             If Microsoft.VisualBasic.Left(Controls(i).Name, 3) = "Txt" Then
-                cw.INIvaluetowriteK = Controls(i).Name
-                cw.INIvaluetowriteVal = Controls(i).Text
+                cw.Property = Controls(i).Name
+                cw.Value = Controls(i).Text
                 INIWriterReaderEngine.WriteIniEntry(cw)
             End If
         Next
@@ -75,12 +75,12 @@ eh:
         If LoadDialog.ShowDialog = DialogResult.Cancel Then Exit Sub
         Dim menu As New INIWriterReaderEngine
         Dim cr As IniReadRequest = New IniReadRequest
-        cr.PathWhereTheININame = LoadDialog.FileName
-        cr.ReadInputFunc = ConversionMode.Version : cr.ReadInputSec = ConversionMode.Version : cr.ReadResultMod = ConversionMode.Version
-        cr.Parse4Section = "Welreto Anti-Cheat Launcher"
+        cr.FileName = LoadDialog.FileName
+        cr.PropertyMode = ConversionMode.Version : cr.SectionMode = ConversionMode.Version : cr.ValueMode = ConversionMode.Version
+        cr.Section = "Welreto Anti-Cheat Launcher"
         For i As Integer = 0 To Me.Controls.Count - 1
             If Microsoft.VisualBasic.Left(Controls(i).Name, 3) = "Txt" Then
-                cr.Parse4Value = Controls(i).Name
+                cr.Property = Controls(i).Name
                 ' Setting Text raises TextChanged, which redraws the preview through Lateral.
                 Controls(i).Text = INIWriterReaderEngine.ReadIniEntry(cr)
             End If

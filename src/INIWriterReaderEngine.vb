@@ -19,14 +19,14 @@ Partial Public NotInheritable Class INIWriterReaderEngine
     Public Shared Function ReadIniValue(ByVal Key As String, ByVal ModifierFunc As INIWriterReaderEngine.ConversionMode) As Object
         Dim Ini_Writer As New INIWriterReaderEngine
         Dim lola As New INIWriterReaderEngine.IniReadRequest
-        lola.ReadInputFunc = ModifierFunc
-        lola.ReadInputSec = ModifierFunc
-        lola.ReadResultMod = ModifierFunc
-        lola.Parse4Section = ResourceStrings.GetString(-1015026923)
-        lola.Parse4Value = Key
+        lola.PropertyMode = ModifierFunc
+        lola.SectionMode = ModifierFunc
+        lola.ValueMode = ModifierFunc
+        lola.Section = ResourceStrings.GetString(-1015026923)
+        lola.Property = Key
         ' The resource suffix is appended to the folder path as is, with no separator added. It
         ' must therefore carry its own separator for the file to land inside that folder.
-        lola.PathWhereTheININame = FileIO.SpecialDirectories.CurrentUserApplicationData + ResourceStrings.GetString(-1015026940)
+        lola.FileName = FileIO.SpecialDirectories.CurrentUserApplicationData + ResourceStrings.GetString(-1015026940)
         Return ReadIniEntry(lola)
     End Function
     ''' <summary>
@@ -43,52 +43,52 @@ Partial Public NotInheritable Class INIWriterReaderEngine
         ' past the end of the buffer.
         Dim sV As String = Space(65535) ' buffer for result
         max4 = 65535 ' maximum string size to return
-        If func.ReadInputFunc = ConversionMode.Mask Then
+        If func.PropertyMode = ConversionMode.Mask Then
             ' Once executed, On Error Resume Next stays active for the rest of this procedure. Any
             ' later error, including one in the API call or the result conversion, is skipped
             ' instead of raised.
             On Error Resume Next
             ' Mask uses UnmaskRawText here, not its inverse, because the key must match the form
             ' WriteIniEntry stored. Encrypt with 99 and ScrambleText follow the same rule.
-            KeyStr = StringModificationEngine.UnmaskRawText(func.Parse4Value)
-        ElseIf func.ReadInputFunc = ConversionMode.Encrypt Then
+            KeyStr = StringModificationEngine.UnmaskRawText(func.Property)
+        ElseIf func.PropertyMode = ConversionMode.Encrypt Then
             On Error Resume Next
-            KeyStr = StringModificationEngine.EncryptText(func.Parse4Value, 99)
-        ElseIf func.ReadInputFunc = ConversionMode.Scramble Then
+            KeyStr = StringModificationEngine.EncryptText(func.Property, 99)
+        ElseIf func.PropertyMode = ConversionMode.Scramble Then
             On Error Resume Next
-            KeyStr = StringModificationEngine.ScrambleText(func.Parse4Value)
+            KeyStr = StringModificationEngine.ScrambleText(func.Property)
         Else
-            KeyStr = func.Parse4Value
+            KeyStr = func.Property
         End If
-        If func.ReadInputSec = ConversionMode.Mask Then
+        If func.SectionMode = ConversionMode.Mask Then
             On Error Resume Next
-            SectionStr = StringModificationEngine.UnmaskRawText(func.Parse4Section)
-        ElseIf func.ReadInputSec = ConversionMode.Encrypt Then
+            SectionStr = StringModificationEngine.UnmaskRawText(func.Section)
+        ElseIf func.SectionMode = ConversionMode.Encrypt Then
             On Error Resume Next
-            SectionStr = CStr(StringModificationEngine.EncryptText(func.Parse4Section, 99))
-        ElseIf func.ReadInputSec = ConversionMode.Scramble Then
+            SectionStr = CStr(StringModificationEngine.EncryptText(func.Section, 99))
+        ElseIf func.SectionMode = ConversionMode.Scramble Then
             On Error Resume Next
-            SectionStr = StringModificationEngine.ScrambleText(func.Parse4Section)
+            SectionStr = StringModificationEngine.ScrambleText(func.Section)
         Else
-            SectionStr = func.Parse4Section
+            SectionStr = func.Section
         End If
         ' The empty default means a missing key or section gives a count of 0 rather than an
         ' error.
-        Bi_res = GetPrivateProfileString(SectionStr, CStr(KeyStr), String.Empty, sV, max4, func.PathWhereTheININame)
-        strToReturn = IniBufferReader.aai(sV, Bi_res)
+        Bi_res = GetPrivateProfileString(SectionStr, CStr(KeyStr), String.Empty, sV, max4, func.FileName)
+        strToReturn = IniBufferReader.ReadCopied(sV, Bi_res)
         ' The GoTo chain works like If/ElseIf: exactly one result conversion runs, chosen by
-        ' ReadResultMod. With none of the three modes, the value is returned as read.
-        If Not func.ReadResultMod = ConversionMode.Mask Then GoTo Dudu
+        ' ValueMode. With none of the three modes, the value is returned as read.
+        If Not func.ValueMode = ConversionMode.Mask Then GoTo Dudu
         On Error Resume Next : strToReturn = StringModificationEngine.UnmaskText(strToReturn)
         Return strToReturn
 Dudu:
-        If Not func.ReadResultMod = ConversionMode.Encrypt Then GoTo Dudu1
+        If Not func.ValueMode = ConversionMode.Encrypt Then GoTo Dudu1
         ' The key 99 has to match the one EncryptText used when the value was written, or the
         ' value will not decrypt.
         On Error Resume Next : strToReturn = CStr(StringModificationEngine.DecryptText(strToReturn, 99))
         Return strToReturn
 Dudu1:
-        If Not func.ReadResultMod = ConversionMode.Scramble Then GoTo Dudu2
+        If Not func.ValueMode = ConversionMode.Scramble Then GoTo Dudu2
         On Error Resume Next : strToReturn = StringModificationEngine.UnscrambleText(strToReturn)
 Dudu2:
         Return strToReturn
@@ -101,13 +101,13 @@ Dudu2:
         Dim Ini_Writer_M_This_Module_Info_Of_This_Module As INIWriterReaderEngine
         Dim Ini_Writer_O As New INIWriterReaderEngine.IniWriteRequest
         Ini_Writer_M_This_Module_Info_Of_This_Module = New INIWriterReaderEngine
-        Ini_Writer_O.KWriterReadFunc = Whatisthevalue
-        Ini_Writer_O.SecWriterReadFunc = Whatisthevalue
-        Ini_Writer_O.ValWriterReadFunc = Whatisthevalue
-        Ini_Writer_O.INIvaluetowriteSec = ResourceStrings.GetString(-1015026923)
-        Ini_Writer_O.INIvaluetowriteK = key
-        Ini_Writer_O.INIvaluetowriteVal = Value
-        Ini_Writer_O.PathWhereTheININame = FileIO.SpecialDirectories.CurrentUserApplicationData + ResourceStrings.GetString(-1015026940)
+        Ini_Writer_O.PropertyMode = Whatisthevalue
+        Ini_Writer_O.SectionMode = Whatisthevalue
+        Ini_Writer_O.ValueMode = Whatisthevalue
+        Ini_Writer_O.Section = ResourceStrings.GetString(-1015026923)
+        Ini_Writer_O.Property = key
+        Ini_Writer_O.Value = Value
+        Ini_Writer_O.FileName = FileIO.SpecialDirectories.CurrentUserApplicationData + ResourceStrings.GetString(-1015026940)
         WriteIniEntry(Ini_Writer_O)
         Ini_Writer_M_This_Module_Info_Of_This_Module = Nothing
     End Sub
@@ -123,35 +123,35 @@ Dudu2:
         Dim StrSection, StrValue As String
         ' The three conversions are independent, so their order does not matter. Only the final
         ' strings passed to the API count.
-        Select Case func.ValWriterReadFunc
+        Select Case func.ValueMode
             Case ConversionMode.Mask
-                StrValue = StringModificationEngine.UnmaskRawText(func.INIvaluetowriteVal)
+                StrValue = StringModificationEngine.UnmaskRawText(func.Value)
             Case ConversionMode.Encrypt
-                StrValue = CStr(StringModificationEngine.EncryptText(func.INIvaluetowriteVal, 99))
+                StrValue = CStr(StringModificationEngine.EncryptText(func.Value, 99))
             Case ConversionMode.Scramble
-                StrValue = StringModificationEngine.ScrambleText(func.INIvaluetowriteVal)
-            Case Else : StrValue = func.INIvaluetowriteVal
+                StrValue = StringModificationEngine.ScrambleText(func.Value)
+            Case Else : StrValue = func.Value
         End Select
-        Select Case func.KWriterReadFunc
+        Select Case func.PropertyMode
             Case ConversionMode.Mask
-                StrKey = StringModificationEngine.UnmaskRawText(func.INIvaluetowriteK)
+                StrKey = StringModificationEngine.UnmaskRawText(func.Property)
             Case ConversionMode.Encrypt
-                StrKey = CStr(StringModificationEngine.EncryptText(func.INIvaluetowriteK, 99))
+                StrKey = CStr(StringModificationEngine.EncryptText(func.Property, 99))
             Case ConversionMode.Scramble
-                StrKey = StringModificationEngine.ScrambleText(func.INIvaluetowriteK)
-            Case Else : StrKey = func.INIvaluetowriteK
+                StrKey = StringModificationEngine.ScrambleText(func.Property)
+            Case Else : StrKey = func.Property
         End Select
-        Select Case func.SecWriterReadFunc
+        Select Case func.SectionMode
             Case ConversionMode.Mask
-                StrSection = StringModificationEngine.UnmaskRawText(func.INIvaluetowriteSec)
+                StrSection = StringModificationEngine.UnmaskRawText(func.Section)
             Case ConversionMode.Encrypt
-                StrSection = CStr(StringModificationEngine.EncryptText(func.INIvaluetowriteSec, 99))
+                StrSection = CStr(StringModificationEngine.EncryptText(func.Section, 99))
             Case ConversionMode.Scramble
-                StrSection = StringModificationEngine.ScrambleText(func.INIvaluetowriteSec)
-            Case Else : StrSection = func.INIvaluetowriteSec
+                StrSection = StringModificationEngine.ScrambleText(func.Section)
+            Case Else : StrSection = func.Section
         End Select
         ' The return value is not read, so the caller cannot tell whether the file was changed.
-        WritePrivateProfileString(StrSection, StrKey, StrValue, func.PathWhereTheININame)
+        WritePrivateProfileString(StrSection, StrKey, StrValue, func.FileName)
     End Sub
     ''' <summary>
     ''' Holds one write: section, key, value, file path and a separate conversion mode for each of
@@ -167,7 +167,7 @@ Dudu2:
         Private sWriteResultMod As ConversionMode = 0
         ''' <summary>
         ''' The constructor with a mode sets all three modes to it; the others set them to 0. Set
-        ''' KWriterReadFunc, SecWriterReadFunc and ValWriterReadFunc to pick a conversion each.
+        ''' PropertyMode, SectionMode and ValueMode to pick a conversion each.
         ''' </summary>
         Public Sub New()
             StrValeWriteResult = String.Empty : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = String.Empty : StrPathWriter = String.Empty : StrSectionWriter = String.Empty
@@ -187,7 +187,7 @@ Dudu2:
         Public Sub New(ByVal Section As String, ByVal ValueToWrite As String, ByVal NameOfKeyName As String, ByVal PathOfCfgFile As String, ByVal cfgFolder As ConversionMode)
             StrValeWriteResult = ValueToWrite : eWriterReadFunc = cfgFolder : swriterModFunc = cfgFolder : sWriteResultMod = cfgFolder : StrKeyWriter = NameOfKeyName : StrPathWriter = PathOfCfgFile : StrSectionWriter = Section
         End Sub
-        Property INIvaluetowriteK() As String
+        Property [Property]() As String
             Get
                 Return StrKeyWriter
             End Get
@@ -195,7 +195,7 @@ Dudu2:
                 StrKeyWriter = Value
             End Set
         End Property
-        Property INIvaluetowriteSec() As String
+        Property Section() As String
             Get
                 Return StrSectionWriter
             End Get
@@ -203,7 +203,7 @@ Dudu2:
                 StrSectionWriter = Value
             End Set
         End Property
-        Property INIvaluetowriteVal() As String
+        Property Value() As String
             Get
                 Return StrValeWriteResult
             End Get
@@ -211,7 +211,7 @@ Dudu2:
                 StrValeWriteResult = Value
             End Set
         End Property
-        Property PathWhereTheININame() As String
+        Property FileName() As String
             Get
                 Return StrPathWriter
             End Get
@@ -219,7 +219,7 @@ Dudu2:
                 StrPathWriter = Value
             End Set
         End Property
-        Property KWriterReadFunc() As ConversionMode
+        Property PropertyMode() As ConversionMode
             Get
                 Return eWriterReadFunc
             End Get
@@ -227,7 +227,7 @@ Dudu2:
                 eWriterReadFunc = Value
             End Set
         End Property
-        Property SecWriterReadFunc() As ConversionMode
+        Property SectionMode() As ConversionMode
             Get
                 Return swriterModFunc
             End Get
@@ -235,7 +235,7 @@ Dudu2:
                 swriterModFunc = Value
             End Set
         End Property
-        Property ValWriterReadFunc() As ConversionMode
+        Property ValueMode() As ConversionMode
             Get
                 Return sWriteResultMod
             End Get
@@ -245,7 +245,7 @@ Dudu2:
         End Property
     End Class
     ''' <summary>
-    ''' Holds one read. StrINIResult holds the file path, exposed as PathWhereTheININame, not a read
+    ''' Holds one read. StrINIResult holds the file path, exposed as FileName, not a read
     ''' result. All modes start at 0 in every constructor.
     ''' </summary>
     Public NotInheritable Class IniReadRequest
@@ -270,7 +270,7 @@ Dudu2:
         Public Sub New(ByVal Section As String, ByVal Parse4keyname As String, ByVal PathOfCfgFile As String, ByVal ModifierFunc As ConversionMode)
             StrParse4Key = Parse4keyname : eReaderReadInputFunc = 0 : eReaderReadInputSec = 0 : eReaderReadResultMod = 0 : StrINIResult = PathOfCfgFile : StrParse4Sec = Section
         End Sub
-        Property Parse4Value() As String
+        Property [Property]() As String
             Get
                 Return StrParse4Key
             End Get
@@ -278,7 +278,7 @@ Dudu2:
                 StrParse4Key = Value
             End Set
         End Property
-        Property Parse4Section() As String
+        Property Section() As String
             Get
                 Return StrParse4Sec
             End Get
@@ -286,7 +286,7 @@ Dudu2:
                 StrParse4Sec = Value
             End Set
         End Property
-        Property PathWhereTheININame() As String
+        Property FileName() As String
             Get
                 Return StrINIResult
             End Get
@@ -294,7 +294,7 @@ Dudu2:
                 StrINIResult = Value
             End Set
         End Property
-        Property ReadInputFunc() As ConversionMode
+        Property PropertyMode() As ConversionMode
             Get
                 Return eReaderReadInputFunc
             End Get
@@ -302,7 +302,7 @@ Dudu2:
                 eReaderReadInputFunc = Value
             End Set
         End Property
-        Property ReadInputSec() As ConversionMode
+        Property SectionMode() As ConversionMode
             Get
                 Return eReaderReadInputSec
             End Get
@@ -310,7 +310,7 @@ Dudu2:
                 eReaderReadInputSec = Value
             End Set
         End Property
-        Property ReadResultMod() As ConversionMode
+        Property ValueMode() As ConversionMode
             Get
                 Return eReaderReadResultMod
             End Get

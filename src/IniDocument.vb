@@ -30,15 +30,15 @@ Public NotInheritable Class IniDocument
 
         Dim Reader As IniReadRequest = New IniReadRequest(FilePath)
         With Reader
-            .ReadInputFunc = ConversionMode.None : .ReadInputSec = ConversionMode.None : .ReadResultMod = ConversionMode.None
-            .PathWhereTheININame = FilePath
+            .PropertyMode = ConversionMode.None : .SectionMode = ConversionMode.None : .ValueMode = ConversionMode.None
+            .FileName = FilePath
         End With
 
         Dim stage As Integer = 0
         ' The header key holds the section count that SaveToFile writes under the same two
         ' resource keys.
-        Reader.Parse4Section = ResourceStrings.GetString(-1015028698)
-        Reader.Parse4Value = ResourceStrings.GetString(-1015028710)
+        Reader.Section = ResourceStrings.GetString(-1015028698)
+        Reader.Property = ResourceStrings.GetString(-1015028710)
 
         stage = CInt(INIWriterReaderEngine.ReadIniEntry(Reader))
 
@@ -46,26 +46,26 @@ Public NotInheritable Class IniDocument
             ' For s greater than 0, Reader.Section still names the cell section of s - 1, so the
             ' name is read from there. SaveToFile writes it in the same order, so the two loops
             ' must change together.
-            Reader.Parse4Value = ResourceStrings.GetString(-1015028623) + CStr(s)
+            Reader.Property = ResourceStrings.GetString(-1015028623) + CStr(s)
             Dim LA As String = INIWriterReaderEngine.ReadIniEntry(Reader)
             Dim tmpSec As IniSection = New IniSection(LA)
-            Reader.Parse4Section = ResourceStrings.GetString(-1015028609) + CType(s, String)
-            Reader.Parse4Value = ResourceStrings.GetString(-1015028654)
+            Reader.Section = ResourceStrings.GetString(-1015028609) + CType(s, String)
+            Reader.Property = ResourceStrings.GetString(-1015028654)
 
             ' A count that is not numeric makes CInt throw, leaving the sections added so far in
             ' place.
             Dim sbcnt As Integer = CInt(INIWriterReaderEngine.ReadIniEntry(Reader))
-            Reader.Parse4Value = ResourceStrings.GetString(-1015028670)
+            Reader.Property = ResourceStrings.GetString(-1015028670)
             Dim rwcnt As Integer = CInt(INIWriterReaderEngine.ReadIniEntry(Reader))
 
             For sb As Integer = 0 To sbcnt - 1
-                Reader.Parse4Value = ResourceStrings.GetString(-1015028297) + CStr(sb)
+                Reader.Property = ResourceStrings.GetString(-1015028297) + CStr(sb)
 
                 tmpSec.SubSection.Add(INIWriterReaderEngine.ReadIniEntry(Reader))
             Next sb
 
             For rw As Integer = 0 To rwcnt - 1
-                Reader.Parse4Value = ResourceStrings.GetString(-1015028319) + CStr(rw)
+                Reader.Property = ResourceStrings.GetString(-1015028319) + CStr(rw)
 
                 tmpSec.Row.Add(INIWriterReaderEngine.ReadIniEntry(Reader))
             Next rw
@@ -73,11 +73,11 @@ Public NotInheritable Class IniDocument
             ' Cells live in a third section per index. A section with 2 subsections and 3 rows
             ' reads 6 cell keys, each built from the subsection index, a separator and the row
             ' index.
-            Reader.Parse4Section = ResourceStrings.GetString(-1015028308) + CType(s, String)
+            Reader.Section = ResourceStrings.GetString(-1015028308) + CType(s, String)
 
             For sb As Integer = 0 To sbcnt - 1
                 For rw As Integer = 0 To rwcnt - 1
-                    Reader.Parse4Value = ResourceStrings.GetString(-1015028351) + CStr(sb) + ResourceStrings.GetString(-1015028342) + CStr(rw)
+                    Reader.Property = ResourceStrings.GetString(-1015028351) + CStr(sb) + ResourceStrings.GetString(-1015028342) + CStr(rw)
                     tmpSec.Item(sb, rw).Value = INIWriterReaderEngine.ReadIniEntry(Reader)
                 Next
             Next
@@ -116,51 +116,51 @@ Public NotInheritable Class IniDocument
 
         Writer = New IniWriteRequest(FilePath)
         With Writer
-            .KWriterReadFunc = ConversionMode.None : .SecWriterReadFunc = ConversionMode.None : .ValWriterReadFunc = ConversionMode.None
-            .PathWhereTheININame = FilePath
+            .PropertyMode = ConversionMode.None : .SectionMode = ConversionMode.None : .ValueMode = ConversionMode.None
+            .FileName = FilePath
         End With
 
         ' LoadFromFile reads exactly this many sections back.
         stage = Sections.Count
-        Writer.INIvaluetowriteSec = ResourceStrings.GetString(-1015028698)
-        Writer.INIvaluetowriteK = ResourceStrings.GetString(-1015028710)
-        Writer.INIvaluetowriteVal = CStr(stage)
+        Writer.Section = ResourceStrings.GetString(-1015028698)
+        Writer.Property = ResourceStrings.GetString(-1015028710)
+        Writer.Value = CStr(stage)
         INIWriterReaderEngine.WriteIniEntry(Writer)
 
         For s As Integer = 0 To stage - 1
             ' Mirrors LoadFromFile: for s greater than 0 this name goes into the cell section of s
             ' - 1 that Writer.Section still names.
-            Writer.INIvaluetowriteK = ResourceStrings.GetString(-1015028623) + CStr(s)
-            Writer.INIvaluetowriteVal = Sections(s).Name
+            Writer.Property = ResourceStrings.GetString(-1015028623) + CStr(s)
+            Writer.Value = Sections(s).Name
             INIWriterReaderEngine.WriteIniEntry(Writer)
 
-            Writer.INIvaluetowriteSec = ResourceStrings.GetString(-1015028609) + CStr(s)
-            Writer.INIvaluetowriteK = ResourceStrings.GetString(-1015028654)
-            Writer.INIvaluetowriteVal = CStr(Sections(s).SubSection.Count)
+            Writer.Section = ResourceStrings.GetString(-1015028609) + CStr(s)
+            Writer.Property = ResourceStrings.GetString(-1015028654)
+            Writer.Value = CStr(Sections(s).SubSection.Count)
             INIWriterReaderEngine.WriteIniEntry(Writer)
 
-            Writer.INIvaluetowriteK = ResourceStrings.GetString(-1015028670)
-            Writer.INIvaluetowriteVal = CStr(Sections(s).Row.Count)
+            Writer.Property = ResourceStrings.GetString(-1015028670)
+            Writer.Value = CStr(Sections(s).Row.Count)
             INIWriterReaderEngine.WriteIniEntry(Writer)
 
             For sb As Integer = 0 To Sections(s).SubSection.Count - 1
-                Writer.INIvaluetowriteK = ResourceStrings.GetString(-1015028297) + CStr(sb)
-                Writer.INIvaluetowriteVal = Sections(s).SubSection(sb)
+                Writer.Property = ResourceStrings.GetString(-1015028297) + CStr(sb)
+                Writer.Value = Sections(s).SubSection(sb)
                 INIWriterReaderEngine.WriteIniEntry(Writer)
             Next sb
 
             For rw As Integer = 0 To Sections(s).Row.Count - 1
-                Writer.INIvaluetowriteK = ResourceStrings.GetString(-1015028319) + CStr(rw)
-                Writer.INIvaluetowriteVal = Sections(s).Row(rw)
+                Writer.Property = ResourceStrings.GetString(-1015028319) + CStr(rw)
+                Writer.Value = Sections(s).Row(rw)
                 INIWriterReaderEngine.WriteIniEntry(Writer)
             Next rw
 
-            Writer.INIvaluetowriteSec = ResourceStrings.GetString(-1015028308) + CStr(s)
+            Writer.Section = ResourceStrings.GetString(-1015028308) + CStr(s)
 
             For sb As Integer = 0 To Sections(s).SubSection.Count - 1
                 For rw As Integer = 0 To Sections(s).Row.Count - 1
-                    Writer.INIvaluetowriteK = ResourceStrings.GetString(-1015028351) + CStr(sb) + ResourceStrings.GetString(-1015028342) + CStr(rw)
-                    Writer.INIvaluetowriteVal = Sections(s).Item(sb, rw).Value
+                    Writer.Property = ResourceStrings.GetString(-1015028351) + CStr(sb) + ResourceStrings.GetString(-1015028342) + CStr(rw)
+                    Writer.Value = Sections(s).Item(sb, rw).Value
                     INIWriterReaderEngine.WriteIniEntry(Writer)
                 Next
             Next

@@ -229,10 +229,10 @@ Partial Public NotInheritable Class ShellHelper
         Dim reader As IniReadRequest
         Dim engine As INIWriterReaderEngine = New INIWriterReaderEngine()
         reader = New IniReadRequest()
-        reader.PathWhereTheININame = folder & ResourceStrings.GetString(-1015026764)
-        reader.ReadInputFunc = ConversionMode.None : reader.ReadInputSec = ConversionMode.None : reader.ReadResultMod = ConversionMode.None
-        reader.Parse4Section = ResourceStrings.GetString(-1015026775)
-        reader.Parse4Value = ResourceStrings.GetString(-1015026785)
+        reader.FileName = folder & ResourceStrings.GetString(-1015026764)
+        reader.PropertyMode = ConversionMode.None : reader.SectionMode = ConversionMode.None : reader.ValueMode = ConversionMode.None
+        reader.Section = ResourceStrings.GetString(-1015026775)
+        reader.Property = ResourceStrings.GetString(-1015026785)
         Return LoadBitmapCopy(INIWriterReaderEngine.ReadIniEntry(reader))
     End Function
 
@@ -250,10 +250,10 @@ Partial Public NotInheritable Class ShellHelper
         Dim reader As IniReadRequest
         Dim engine As INIWriterReaderEngine = New INIWriterReaderEngine()
         reader = New IniReadRequest()
-        reader.PathWhereTheININame = folder & ResourceStrings.GetString(-1015026764)
-        reader.ReadInputFunc = ConversionMode.None : reader.ReadInputSec = ConversionMode.None : reader.ReadResultMod = ConversionMode.None
-        reader.Parse4Section = ResourceStrings.GetString(-1015026775)
-        reader.Parse4Value = ResourceStrings.GetString(-1015026785)
+        reader.FileName = folder & ResourceStrings.GetString(-1015026764)
+        reader.PropertyMode = ConversionMode.None : reader.SectionMode = ConversionMode.None : reader.ValueMode = ConversionMode.None
+        reader.Section = ResourceStrings.GetString(-1015026775)
+        reader.Property = ResourceStrings.GetString(-1015026785)
         Return INIWriterReaderEngine.ReadIniEntry(reader)
     End Function
 
@@ -272,20 +272,20 @@ Partial Public NotInheritable Class ShellHelper
         Dim writer As IniWriteRequest
         Dim engine As INIWriterReaderEngine = New INIWriterReaderEngine()
         writer = New IniWriteRequest()
-        writer.PathWhereTheININame = folder & ResourceStrings.GetString(-1015026764)
-        writer.KWriterReadFunc = ConversionMode.None : writer.SecWriterReadFunc = ConversionMode.None : writer.ValWriterReadFunc = ConversionMode.None
-        writer.INIvaluetowriteSec = ResourceStrings.GetString(-1015026775)
-        writer.INIvaluetowriteK = ResourceStrings.GetString(-1015026785)
-        writer.INIvaluetowriteVal = value
+        writer.FileName = folder & ResourceStrings.GetString(-1015026764)
+        writer.PropertyMode = ConversionMode.None : writer.SectionMode = ConversionMode.None : writer.ValueMode = ConversionMode.None
+        writer.Section = ResourceStrings.GetString(-1015026775)
+        writer.Property = ResourceStrings.GetString(-1015026785)
+        writer.Value = value
         INIWriterReaderEngine.WriteIniEntry(writer)
-        writer.INIvaluetowriteK = ResourceStrings.GetString(-1015026804)
-        writer.INIvaluetowriteVal = CStr(0)
+        writer.Property = ResourceStrings.GetString(-1015026804)
+        writer.Value = CStr(0)
         INIWriterReaderEngine.WriteIniEntry(writer)
-        writer.INIvaluetowriteK = ResourceStrings.GetString(-1015026692)
-        writer.INIvaluetowriteVal = CStr(0)
+        writer.Property = ResourceStrings.GetString(-1015026692)
+        writer.Value = CStr(0)
         INIWriterReaderEngine.WriteIniEntry(writer)
-        writer.INIvaluetowriteK = ResourceStrings.GetString(-1015026736)
-        writer.INIvaluetowriteVal = String.Empty
+        writer.Property = ResourceStrings.GetString(-1015026736)
+        writer.Value = String.Empty
         INIWriterReaderEngine.WriteIniEntry(writer)
         ' Attributes are set after all writes. Assigning the folder attributes replaces them, so
         ' flags it had before, such as ReadOnly, are cleared.

@@ -32,7 +32,7 @@ Public Class IniTests
         ' Section and key match without regard to case; a missing key gives the empty default.
         Dim request As New IniReadRequest("VIDEO", "width", ini)
         Assert.Equal("1024", ReadIniEntry(request))
-        request.Parse4Value = "Height"
+        request.Property = "Height"
         Assert.Equal("", ReadIniEntry(request))
         Assert.Equal({"[Video]", "Width=1024"}, File.ReadAllLines(Path.Combine(folder, "game.ini")))
     End Sub
@@ -89,7 +89,7 @@ Public Class IniTests
         masked.SaveEntries(False)
         Assert.DoesNotContain("Width", File.ReadAllText(other))
         Dim request As New IniReadRequest("Video", "Width", other)
-        request.ReadInputFunc = ConversionMode.Mask : request.ReadInputSec = ConversionMode.Mask : request.ReadResultMod = ConversionMode.Mask
+        request.PropertyMode = ConversionMode.Mask : request.SectionMode = ConversionMode.Mask : request.ValueMode = ConversionMode.Mask
         Assert.Equal("800", ReadIniEntry(request))
 
         ' Nothing is left to write after a save that clears, after Clear, or while KeyName is blank.
