@@ -16,142 +16,137 @@ Partial Public NotInheritable Class INIWriterReaderEngine
     ''' given mode must be read back with that same mode. Section and file come from the same
     ''' resource strings as in WriteIniValue, so both always address the same entry.
     ''' </summary>
-    Public Shared Function ReadIniValue(ByVal Key As String, ByVal ModifierFunc As INIWriterReaderEngine.ConversionMode) As Object
-        Dim Ini_Writer As New INIWriterReaderEngine
-        Dim lola As New INIWriterReaderEngine.IniReadRequest
-        lola.PropertyMode = ModifierFunc
-        lola.SectionMode = ModifierFunc
-        lola.ValueMode = ModifierFunc
-        lola.Section = ResourceStrings.GetString(-1015026923)
-        lola.Property = Key
+    Public Shared Function ReadIniValue(ByVal key As String, ByVal mode As ConversionMode) As Object
+        Dim request As New IniReadRequest
+        request.PropertyMode = mode
+        request.SectionMode = mode
+        request.ValueMode = mode
+        request.Section = ResourceStrings.GetString(-1015026923)
+        request.Property = key
         ' The resource suffix is appended to the folder path as is, with no separator added. It
         ' must therefore carry its own separator for the file to land inside that folder.
-        lola.FileName = FileIO.SpecialDirectories.CurrentUserApplicationData + ResourceStrings.GetString(-1015026940)
-        Return ReadIniEntry(lola)
+        request.FileName = FileIO.SpecialDirectories.CurrentUserApplicationData + ResourceStrings.GetString(-1015026940)
+        Return ReadIniEntry(request)
     End Function
     ''' <summary>
     ''' Finds the stored entry by converting the key and section exactly as the write path does,
     ''' then undoes the value conversion on the result.
     ''' </summary>
-    Public Shared Function ReadIniEntry(ByVal func As INIWriterReaderEngine.IniReadRequest) As String
+    Public Shared Function ReadIniEntry(ByVal request As IniReadRequest) As String
         Dim KeyStr As Object
-        Dim max4 As Integer
-        Dim Bi_res As Integer
+        Dim maxLength As Integer
+        Dim copied As Integer
         Dim strToReturn As String
         Dim SectionStr As String
-        ' The buffer length and max4 must stay equal. If max4 were larger, the API could write
-        ' past the end of the buffer.
-        Dim sV As String = Space(65535) ' buffer for result
-        max4 = 65535 ' maximum string size to return
-        If func.PropertyMode = ConversionMode.Mask Then
+        ' The buffer length and maxLength must stay equal. If maxLength were larger, the API could
+        ' write past the end of the buffer.
+        Dim buffer As String = Space(65535)
+        maxLength = 65535 ' maximum string size to return
+        If request.PropertyMode = ConversionMode.Mask Then
             ' Once executed, On Error Resume Next stays active for the rest of this procedure. Any
             ' later error, including one in the API call or the result conversion, is skipped
             ' instead of raised.
             On Error Resume Next
             ' Mask uses UnmaskRawText here, not its inverse, because the key must match the form
             ' WriteIniEntry stored. Encrypt with 99 and ScrambleText follow the same rule.
-            KeyStr = StringModificationEngine.UnmaskRawText(func.Property)
-        ElseIf func.PropertyMode = ConversionMode.Encrypt Then
+            KeyStr = StringModificationEngine.UnmaskRawText(request.Property)
+        ElseIf request.PropertyMode = ConversionMode.Encrypt Then
             On Error Resume Next
-            KeyStr = StringModificationEngine.EncryptText(func.Property, 99)
-        ElseIf func.PropertyMode = ConversionMode.Scramble Then
+            KeyStr = StringModificationEngine.EncryptText(request.Property, 99)
+        ElseIf request.PropertyMode = ConversionMode.Scramble Then
             On Error Resume Next
-            KeyStr = StringModificationEngine.ScrambleText(func.Property)
+            KeyStr = StringModificationEngine.ScrambleText(request.Property)
         Else
-            KeyStr = func.Property
+            KeyStr = request.Property
         End If
-        If func.SectionMode = ConversionMode.Mask Then
+        If request.SectionMode = ConversionMode.Mask Then
             On Error Resume Next
-            SectionStr = StringModificationEngine.UnmaskRawText(func.Section)
-        ElseIf func.SectionMode = ConversionMode.Encrypt Then
+            SectionStr = StringModificationEngine.UnmaskRawText(request.Section)
+        ElseIf request.SectionMode = ConversionMode.Encrypt Then
             On Error Resume Next
-            SectionStr = CStr(StringModificationEngine.EncryptText(func.Section, 99))
-        ElseIf func.SectionMode = ConversionMode.Scramble Then
+            SectionStr = CStr(StringModificationEngine.EncryptText(request.Section, 99))
+        ElseIf request.SectionMode = ConversionMode.Scramble Then
             On Error Resume Next
-            SectionStr = StringModificationEngine.ScrambleText(func.Section)
+            SectionStr = StringModificationEngine.ScrambleText(request.Section)
         Else
-            SectionStr = func.Section
+            SectionStr = request.Section
         End If
         ' The empty default means a missing key or section gives a count of 0 rather than an
         ' error.
-        Bi_res = GetPrivateProfileString(SectionStr, CStr(KeyStr), String.Empty, sV, max4, func.FileName)
-        strToReturn = IniBufferReader.ReadCopied(sV, Bi_res)
+        copied = GetPrivateProfileString(SectionStr, CStr(KeyStr), String.Empty, buffer, maxLength, request.FileName)
+        strToReturn = IniBufferReader.ReadCopied(buffer, copied)
         ' The GoTo chain works like If/ElseIf: exactly one result conversion runs, chosen by
         ' ValueMode. With none of the three modes, the value is returned as read.
-        If Not func.ValueMode = ConversionMode.Mask Then GoTo Dudu
+        If Not request.ValueMode = ConversionMode.Mask Then GoTo NotMask
         On Error Resume Next : strToReturn = StringModificationEngine.UnmaskText(strToReturn)
         Return strToReturn
-Dudu:
-        If Not func.ValueMode = ConversionMode.Encrypt Then GoTo Dudu1
+NotMask:
+        If Not request.ValueMode = ConversionMode.Encrypt Then GoTo NotEncrypt
         ' The key 99 has to match the one EncryptText used when the value was written, or the
         ' value will not decrypt.
         On Error Resume Next : strToReturn = CStr(StringModificationEngine.DecryptText(strToReturn, 99))
         Return strToReturn
-Dudu1:
-        If Not func.ValueMode = ConversionMode.Scramble Then GoTo Dudu2
+NotEncrypt:
+        If Not request.ValueMode = ConversionMode.Scramble Then GoTo NotScramble
         On Error Resume Next : strToReturn = StringModificationEngine.UnscrambleText(strToReturn)
-Dudu2:
+NotScramble:
         Return strToReturn
     End Function
     ''' <summary>
     ''' Writes one value into the fixed section and file that ReadIniValue reads. The value is
     ''' converted the same way as the key and section.
     ''' </summary>
-    Public Shared Sub WriteIniValue(ByVal key As String, ByVal Value As String, ByVal Whatisthevalue As INIWriterReaderEngine.ConversionMode)
-        Dim Ini_Writer_M_This_Module_Info_Of_This_Module As INIWriterReaderEngine
-        Dim Ini_Writer_O As New INIWriterReaderEngine.IniWriteRequest
-        Ini_Writer_M_This_Module_Info_Of_This_Module = New INIWriterReaderEngine
-        Ini_Writer_O.PropertyMode = Whatisthevalue
-        Ini_Writer_O.SectionMode = Whatisthevalue
-        Ini_Writer_O.ValueMode = Whatisthevalue
-        Ini_Writer_O.Section = ResourceStrings.GetString(-1015026923)
-        Ini_Writer_O.Property = key
-        Ini_Writer_O.Value = Value
-        Ini_Writer_O.FileName = FileIO.SpecialDirectories.CurrentUserApplicationData + ResourceStrings.GetString(-1015026940)
-        WriteIniEntry(Ini_Writer_O)
-        Ini_Writer_M_This_Module_Info_Of_This_Module = Nothing
+    Public Shared Sub WriteIniValue(ByVal key As String, ByVal value As String, ByVal mode As ConversionMode)
+        Dim request As New IniWriteRequest
+        request.PropertyMode = mode
+        request.SectionMode = mode
+        request.ValueMode = mode
+        request.Section = ResourceStrings.GetString(-1015026923)
+        request.Property = key
+        request.Value = value
+        request.FileName = FileIO.SpecialDirectories.CurrentUserApplicationData + ResourceStrings.GetString(-1015026940)
+        WriteIniEntry(request)
     End Sub
     ''' <summary>
     ''' Any error in a conversion is skipped. The affected string then stays Nothing, and Nothing
     ''' reaches the API as a null pointer. For WritePrivateProfileString, a null value deletes the
     ''' key and a null key deletes the whole section.
     ''' </summary>
-    Public Shared Sub WriteIniEntry(ByVal func As INIWriterReaderEngine.IniWriteRequest)
+    Public Shared Sub WriteIniEntry(ByVal request As IniWriteRequest)
         On Error Resume Next
         Dim StrKey As String
-        Dim StringModificationEngine_File_Encryption_Part_2_Alt_3_Write As New StringModificationEngine
         Dim StrSection, StrValue As String
         ' The three conversions are independent, so their order does not matter. Only the final
         ' strings passed to the API count.
-        Select Case func.ValueMode
+        Select Case request.ValueMode
             Case ConversionMode.Mask
-                StrValue = StringModificationEngine.UnmaskRawText(func.Value)
+                StrValue = StringModificationEngine.UnmaskRawText(request.Value)
             Case ConversionMode.Encrypt
-                StrValue = CStr(StringModificationEngine.EncryptText(func.Value, 99))
+                StrValue = CStr(StringModificationEngine.EncryptText(request.Value, 99))
             Case ConversionMode.Scramble
-                StrValue = StringModificationEngine.ScrambleText(func.Value)
-            Case Else : StrValue = func.Value
+                StrValue = StringModificationEngine.ScrambleText(request.Value)
+            Case Else : StrValue = request.Value
         End Select
-        Select Case func.PropertyMode
+        Select Case request.PropertyMode
             Case ConversionMode.Mask
-                StrKey = StringModificationEngine.UnmaskRawText(func.Property)
+                StrKey = StringModificationEngine.UnmaskRawText(request.Property)
             Case ConversionMode.Encrypt
-                StrKey = CStr(StringModificationEngine.EncryptText(func.Property, 99))
+                StrKey = CStr(StringModificationEngine.EncryptText(request.Property, 99))
             Case ConversionMode.Scramble
-                StrKey = StringModificationEngine.ScrambleText(func.Property)
-            Case Else : StrKey = func.Property
+                StrKey = StringModificationEngine.ScrambleText(request.Property)
+            Case Else : StrKey = request.Property
         End Select
-        Select Case func.SectionMode
+        Select Case request.SectionMode
             Case ConversionMode.Mask
-                StrSection = StringModificationEngine.UnmaskRawText(func.Section)
+                StrSection = StringModificationEngine.UnmaskRawText(request.Section)
             Case ConversionMode.Encrypt
-                StrSection = CStr(StringModificationEngine.EncryptText(func.Section, 99))
+                StrSection = CStr(StringModificationEngine.EncryptText(request.Section, 99))
             Case ConversionMode.Scramble
-                StrSection = StringModificationEngine.ScrambleText(func.Section)
-            Case Else : StrSection = func.Section
+                StrSection = StringModificationEngine.ScrambleText(request.Section)
+            Case Else : StrSection = request.Section
         End Select
         ' The return value is not read, so the caller cannot tell whether the file was changed.
-        WritePrivateProfileString(StrSection, StrKey, StrValue, func.FileName)
+        WritePrivateProfileString(StrSection, StrKey, StrValue, request.FileName)
     End Sub
     ''' <summary>
     ''' Holds one write: section, key, value, file path and a separate conversion mode for each of
