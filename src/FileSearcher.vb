@@ -4,12 +4,12 @@ Imports System.Collections.ObjectModel
 Partial Public NotInheritable Class FileSearcher
 
     ''' <summary>
-    ''' Zero means matching by the Like patterns sgl and stl. Any other value means matching that
-    ''' handle only.
+    ''' Zero means matching by the Like patterns titlePattern and classPattern. Any other value
+    ''' means matching that handle only.
     ''' </summary>
     Private Shared searchHandle As Integer = 0
-    Private Shared sgl As String
-    Private Shared stl As String
+    Private Shared titlePattern As String
+    Private Shared classPattern As String
 
     Private Shared results As New List(Of SearchResult)
     Private Shared searchAll As Boolean
@@ -20,36 +20,36 @@ Partial Public NotInheritable Class FileSearcher
     Private Declare Function GetWindowText Lib "user32" Alias "GetWindowTextA" (ByVal hwnd As Integer, ByVal lpString As String, ByVal cch As Integer) As Integer
     Private Declare Function GetClassName Lib "user32" Alias "GetClassNameA" (ByVal hwnd As Integer, ByVal lpClassName As String, ByVal nMaxCount As Integer) As Integer
 
-    Private Shared Sub AddMatch(ByVal howoften As Integer)
+    Private Shared Sub AddMatch(ByVal hwnd As Integer)
 
-        Dim howmuchstr As String
-        Dim ex As String
-        Dim ti As String
-        Dim behind As Integer
+        Dim buffer As String
+        Dim title As String
+        Dim className As String
+        Dim length As Integer
 
-        howoften = GetWindow(howoften, 5)
-        While howoften <> 0
+        hwnd = GetWindow(hwnd, 5)
+        While hwnd <> 0
 
             If searchHandle = 0 Then
-                howmuchstr = Space(1024)
-                behind = GetWindowText(howoften, howmuchstr, 1024)
-                ex = howmuchstr.Substring(0, behind)
-                howmuchstr = Space(1024)
-                behind = GetClassName(howoften, howmuchstr, 1024)
-                ti = howmuchstr.Substring(0, behind)
+                buffer = Space(1024)
+                length = GetWindowText(hwnd, buffer, 1024)
+                title = buffer.Substring(0, length)
+                buffer = Space(1024)
+                length = GetClassName(hwnd, buffer, 1024)
+                className = buffer.Substring(0, length)
 
-                If ex Like sgl And ti Like stl Then _
-                    results.Add(New SearchResult(howoften))
+                If title Like titlePattern And className Like classPattern Then _
+                    results.Add(New SearchResult(hwnd))
 
-                AddMatch(howoften)
+                AddMatch(hwnd)
 
             Else
 
-                If searchHandle = howoften Then _
-                    results.Add(New SearchResult(howoften))
+                If searchHandle = hwnd Then _
+                    results.Add(New SearchResult(hwnd))
             End If
 
-            howoften = GetWindow(howoften, 2)
+            hwnd = GetWindow(hwnd, 2)
 
         End While
 
@@ -58,31 +58,31 @@ Partial Public NotInheritable Class FileSearcher
     ''' <summary>
     ''' Always returns True. When searchAll is set, it also calls AddMatch for the same value.
     ''' </summary>
-    Private Shared Function MatchWindow(ByVal howoften As Integer, ByVal prevPHANDLE As Integer) As Boolean
+    Private Shared Function MatchWindow(ByVal hwnd As Integer, ByVal lParam As Integer) As Boolean
 
-        Dim howmuchstr As String
-        Dim ex As String
-        Dim ti As String
-        Dim behind As Integer
+        Dim buffer As String
+        Dim title As String
+        Dim className As String
+        Dim length As Integer
 
         If searchHandle = 0 Then
-            howmuchstr = Space(1024)
-            behind = GetWindowText(howoften, howmuchstr, 1024)
-            ex = howmuchstr.Substring(0, behind)
-            howmuchstr = Space(1024)
-            behind = GetClassName(howoften, howmuchstr, 1024)
-            ti = howmuchstr.Substring(0, behind)
+            buffer = Space(1024)
+            length = GetWindowText(hwnd, buffer, 1024)
+            title = buffer.Substring(0, length)
+            buffer = Space(1024)
+            length = GetClassName(hwnd, buffer, 1024)
+            className = buffer.Substring(0, length)
 
-            If ex Like sgl And ti Like stl Then _
-                results.Add(New SearchResult(howoften))
+            If title Like titlePattern And className Like classPattern Then _
+                results.Add(New SearchResult(hwnd))
 
             If searchAll Then
-                AddMatch(howoften)
+                AddMatch(hwnd)
             End If
 
         Else
-            If searchHandle = howoften Then _
-                results.Add(New SearchResult(howoften))
+            If searchHandle = hwnd Then _
+                results.Add(New SearchResult(hwnd))
         End If
 
         Return True
@@ -93,8 +93,8 @@ Partial Public NotInheritable Class FileSearcher
         Protected _handle As IntPtr
     End Class
 
-    Public Shared Function CreateResult(ByVal PHANDLE As Integer) As SearchResult
-        Return New SearchResult(PHANDLE)
+    Public Shared Function CreateResult(ByVal handle As Integer) As SearchResult
+        Return New SearchResult(handle)
     End Function
 
 
@@ -102,11 +102,11 @@ Partial Public NotInheritable Class FileSearcher
     ''' The returned collection is a read-only view over the shared results list, so the next search
     ''' empties collections already handed out. All state is static, so searches must not overlap.
     ''' </summary>
-    Public Shared Function FindFiles(ByVal exename As String, ByVal title As String) As ReadOnlyCollection(Of SearchResult)
+    Public Shared Function FindWindows(ByVal className As String, ByVal title As String) As ReadOnlyCollection(Of SearchResult)
 
         searchHandle = 0
-        stl = exename
-        sgl = title
+        classPattern = className
+        titlePattern = title
         searchAll = False
 
         results.Clear()
@@ -114,20 +114,20 @@ Partial Public NotInheritable Class FileSearcher
         Dim r As New ReadOnlyCollection(Of SearchResult)(results)
 
         searchHandle = 0
-        sgl = Nothing
-        stl = Nothing
+        titlePattern = Nothing
+        classPattern = Nothing
 
         Return r
     End Function
 
     ''' <summary>
-    ''' Same as FindFiles except that searchAll is True.
+    ''' Same as FindWindows except that searchAll is True.
     ''' </summary>
-    Public Shared Function FindFilesRecursive(ByVal exename As String, ByVal title As String) As ReadOnlyCollection(Of SearchResult)
+    Public Shared Function FindWindowsRecursive(ByVal className As String, ByVal title As String) As ReadOnlyCollection(Of SearchResult)
 
         searchHandle = 0
-        stl = exename
-        sgl = title
+        classPattern = className
+        titlePattern = title
         searchAll = True
 
         results.Clear()
@@ -135,8 +135,8 @@ Partial Public NotInheritable Class FileSearcher
         Dim r As New ReadOnlyCollection(Of SearchResult)(results)
 
         searchHandle = 0
-        sgl = Nothing
-        stl = Nothing
+        titlePattern = Nothing
+        classPattern = Nothing
 
         Return r
     End Function

@@ -19,29 +19,29 @@ Public Class FileSearcherTests
 
     ' Mono's forms have no class (WM_CLASS): the form gets one as a Windows program's would have.
     <Fact>
-    Public Sub FindFilesFindsShownFormByTitleAndClass()
+    Public Sub FindWindowsFindsShownFormByTitleAndClass()
         Dim title As String = Guid.NewGuid().ToString("N")
         Using form As New Form With {.Text = "AlbeTo " & title}
             form.Show()
             Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)
             XSetClassHint(display, OuterWindow(form), New ClassHint With {.Name = "albeto", .ClassName = "AlbeToWindow"})
             XCloseDisplay(display)
-            Assert.True(WaitFor(Function() FileSearcher.FindFiles("AlbeTo*", "*" & title).Count = 1))
-            Assert.Equal(OuterWindow(form), FileSearcher.FindFiles("*Window", "*" & title)(0).Handle)
-            Assert.Empty(FileSearcher.FindFiles("*", "*" & Guid.NewGuid().ToString("N")))
-            Assert.Empty(FileSearcher.FindFiles("albeto", "*" & title))
+            Assert.True(WaitFor(Function() FileSearcher.FindWindows("AlbeTo*", "*" & title).Count = 1))
+            Assert.Equal(OuterWindow(form), FileSearcher.FindWindows("*Window", "*" & title)(0).Handle)
+            Assert.Empty(FileSearcher.FindWindows("*", "*" & Guid.NewGuid().ToString("N")))
+            Assert.Empty(FileSearcher.FindWindows("albeto", "*" & title))
         End Using
     End Sub
 
     <Fact>
-    Public Sub FindFilesRecursiveAlsoFindsChildControl()
+    Public Sub FindWindowsRecursiveAlsoFindsChildControl()
         Dim text As String = Guid.NewGuid().ToString("N")
         Using form As New Form, button As New Button With {.Text = text}
             form.Controls.Add(button)
             form.Show()
-            Assert.True(WaitFor(Function() FileSearcher.FindFilesRecursive("*", text).Count = 1))
-            Assert.Equal(OuterWindow(button), FileSearcher.FindFilesRecursive("*", text)(0).Handle)
-            Assert.Empty(FileSearcher.FindFiles("*", text))
+            Assert.True(WaitFor(Function() FileSearcher.FindWindowsRecursive("*", text).Count = 1))
+            Assert.Equal(OuterWindow(button), FileSearcher.FindWindowsRecursive("*", text)(0).Handle)
+            Assert.Empty(FileSearcher.FindWindows("*", text))
         End Using
     End Sub
 
