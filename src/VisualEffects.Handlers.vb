@@ -18,7 +18,7 @@ Partial Public NotInheritable Class VisualEffects
         ''' Sets the object's ForeColor to the first colour and fades it to the second.
         ''' </summary>
         Public Sub Start()
-            m_Color.ForeColor = m_ColUsed
+            m_Target.ForeColor = m_FromColor
             m_InAction = False
             m_Timer.Start()
         End Sub
@@ -29,11 +29,11 @@ Partial Public NotInheritable Class VisualEffects
 
         ' m_InAction is set while fading back to the first colour. Blink turns back at each end,
         ' Once stops at the second colour.
-        Private Sub DoElementTick_List(ByVal sender As Object, ByVal e As EventArgs)
-            Dim target As Color = If(m_InAction, m_ColUsed, m_ColUsual)
-            m_Color.ForeColor = StepTo(m_Color.ForeColor, target)
-            If m_Color.ForeColor.ToArgb() <> target.ToArgb() Then Exit Sub
-            If m_Status = ColorFadeStyle.Blink Then m_InAction = Not m_InAction Else m_Timer.Stop()
+        Private Sub FadeTick(ByVal sender As Object, ByVal e As EventArgs)
+            Dim target As Color = If(m_InAction, m_FromColor, m_ToColor)
+            m_Target.ForeColor = StepTo(m_Target.ForeColor, target)
+            If m_Target.ForeColor.ToArgb() <> target.ToArgb() Then Exit Sub
+            If m_Style = ColorFadeStyle.Blink Then m_InAction = Not m_InAction Else m_Timer.Stop()
         End Sub
     End Class
 
@@ -41,20 +41,20 @@ Partial Public NotInheritable Class VisualEffects
         Private m_Back As Boolean
 
         ' m_InAction is set while the mouse is on the control, m_Back while Blink fades back.
-        Private Sub DoSenderElementTick_List(ByVal sender As Object, ByVal e As EventArgs)
-            Dim target As Color = If(m_InAction And Not m_Back, m_ColUsed, m_ColUsual)
-            m_Contr.BackColor = StepTo(m_Contr.BackColor, target)
-            If m_Contr.BackColor.ToArgb() <> target.ToArgb() Then Exit Sub
-            If m_InAction And m_Status = ColorFadeStyle.Blink Then m_Back = Not m_Back Else m_Timer.Stop()
+        Private Sub FadeTick(ByVal sender As Object, ByVal e As EventArgs)
+            Dim target As Color = If(m_InAction And Not m_Back, m_FromColor, m_ToColor)
+            m_Control.BackColor = StepTo(m_Control.BackColor, target)
+            If m_Control.BackColor.ToArgb() <> target.ToArgb() Then Exit Sub
+            If m_InAction And m_Style = ColorFadeStyle.Blink Then m_Back = Not m_Back Else m_Timer.Stop()
         End Sub
 
-        Private Sub PictureBox_MouseEnter_List(ByVal sender As Object, ByVal e As EventArgs)
+        Private Sub Control_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
             m_InAction = True
             m_Back = False
             m_Timer.Start()
         End Sub
 
-        Private Sub PictureBox_MouseLeave_List(ByVal sender As Object, ByVal e As EventArgs)
+        Private Sub Control_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
             m_InAction = False
             m_Timer.Start()
         End Sub
