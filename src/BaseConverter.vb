@@ -165,8 +165,7 @@ Public NotInheritable Class BaseConverter
         Try
             DigitValue = CInt(ch)
         Catch ex As Exception
-            Dim add55 As Integer = 55
-            DigitValue = Asc(ch) - add55
+            DigitValue = Asc(ch) - 55
         End Try
     End Function
 

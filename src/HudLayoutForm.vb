@@ -56,7 +56,6 @@ eh:
 
     Private Sub saveiniview(ByVal sender As Object, ByVal e As System.EventArgs) Handles SaveButton.Click 'Save actual layout to .ini
         If SaveDialog.ShowDialog = DialogResult.Cancel Then Exit Sub
-        Dim menu As New INIWriterReaderEngine
         Dim cw As IniWriteRequest = New IniWriteRequest
         cw.FileName = SaveDialog.FileName
         cw.PropertyMode = ConversionMode.Version : cw.SectionMode = ConversionMode.Version : cw.ValueMode = ConversionMode.Version
@@ -73,7 +72,6 @@ eh:
 
     Private Sub LoadViewIni(ByVal sender As Object, ByVal e As System.EventArgs) Handles LoadButton.Click 'Load a layout of ini file
         If LoadDialog.ShowDialog = DialogResult.Cancel Then Exit Sub
-        Dim menu As New INIWriterReaderEngine
         Dim cr As IniReadRequest = New IniReadRequest
         cr.FileName = LoadDialog.FileName
         cr.PropertyMode = ConversionMode.Version : cr.SectionMode = ConversionMode.Version : cr.ValueMode = ConversionMode.Version

@@ -76,10 +76,10 @@ Public NotInheritable Class ImageTools
     End Function
 
     ''' <summary>
-    ''' y becomes the alpha of c, so it must be 0 to 255 or FromArgb throws.
+    ''' alpha becomes the alpha of c, so it must be 0 to 255 or FromArgb throws.
     ''' </summary>
-    Public Shared Function ApplyAlphaColor(ByVal bm As Image, ByVal y As Integer, ByVal c As Color) As Image
-        Return MakeColorTransparent(bm, Color.FromArgb(y, CInt(c.R), CInt(c.G), CInt(c.B)))
+    Public Shared Function ApplyAlphaColor(ByVal bm As Image, ByVal alpha As Integer, ByVal c As Color) As Image
+        Return MakeColorTransparent(bm, Color.FromArgb(alpha, c.R, c.G, c.B))
     End Function
 
     Public Shared Function MakeColorTransparent(ByVal bm As Image, ByVal c As Color) As Image

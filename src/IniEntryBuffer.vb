@@ -101,7 +101,6 @@ Public NotInheritable Class IniEntryBuffer
     ''' the rest still in the collection.
     ''' </summary>
     Public Sub WriteEntries(ByRef entries As Collection(Of IniWriteRequest), ByVal clearAfter As Boolean)
-        Dim engine As INIWriterReaderEngine = New INIWriterReaderEngine()
         Dim entry As IniWriteRequest
         For Each entry In entries
             INIWriterReaderEngine.WriteIniEntry(entry)
@@ -109,7 +108,6 @@ Public NotInheritable Class IniEntryBuffer
         If clearAfter Then
             ResetEntries(entries)
         End If
-        engine = Nothing
     End Sub
 
     Public Sub SaveEntries(ByVal clearAfter As Boolean)

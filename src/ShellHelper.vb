@@ -227,7 +227,6 @@ Partial Public NotInheritable Class ShellHelper
             Return Nothing
         End If
         Dim reader As IniReadRequest
-        Dim engine As INIWriterReaderEngine = New INIWriterReaderEngine()
         reader = New IniReadRequest()
         reader.FileName = folder & ResourceStrings.GetString(-1015026764)
         reader.PropertyMode = ConversionMode.None : reader.SectionMode = ConversionMode.None : reader.ValueMode = ConversionMode.None
@@ -248,7 +247,6 @@ Partial Public NotInheritable Class ShellHelper
             Return Nothing
         End If
         Dim reader As IniReadRequest
-        Dim engine As INIWriterReaderEngine = New INIWriterReaderEngine()
         reader = New IniReadRequest()
         reader.FileName = folder & ResourceStrings.GetString(-1015026764)
         reader.PropertyMode = ConversionMode.None : reader.SectionMode = ConversionMode.None : reader.ValueMode = ConversionMode.None
@@ -270,7 +268,6 @@ Partial Public NotInheritable Class ShellHelper
             FileIO.FileSystem.DeleteFile(folder & ResourceStrings.GetString(-1015026764))
         End If
         Dim writer As IniWriteRequest
-        Dim engine As INIWriterReaderEngine = New INIWriterReaderEngine()
         writer = New IniWriteRequest()
         writer.FileName = folder & ResourceStrings.GetString(-1015026764)
         writer.PropertyMode = ConversionMode.None : writer.SectionMode = ConversionMode.None : writer.ValueMode = ConversionMode.None

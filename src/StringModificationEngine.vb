@@ -309,7 +309,6 @@ UnexpectedError:
             End If
             Result += A5
         Next
-        Dim CC As New StringModificationEngine
         Result = UnmaskRawText(Result)
         Return Result
 UnexpectedError:

@@ -5,7 +5,7 @@ Partial Public NotInheritable Class WindowDrag
         Call ReleaseCapture()
         ' 161 is WM_NCLBUTTONDOWN and 2 is HTCAPTION, so Windows moves the window as if its title
         ' bar were dragged. Releasing capture first lets Windows take over the mouse.
-        Call SendMessage(handle, 161, 2, 0)
+        Call SendMessage(handle, 161, HitArea.Caption, 0)
     End Sub
     Public Shared Sub DragControl(ByVal target As Windows.Forms.Control)
         DragWindow(target.Handle.ToInt32)
@@ -13,7 +13,7 @@ Partial Public NotInheritable Class WindowDrag
     Public Shared Sub DragOrStartWorker()
         Dim helpers As New ThreadHelpers
         If helpers.Equals(My.Application) Then
-            DragWindow(New IntPtr(0).ToInt32)
+            DragWindow(0)
         Else
             ' RunWorkerAsync throws if the worker is already busy.
             FileNames.MainForm.Worker.RunWorkerAsync()
