@@ -232,16 +232,16 @@ Partial Public NotInheritable Class SlicedImagePanel
         Get
             Return _sliceSpec
         End Get
-        Set(ByVal _show As String)
+        Set(ByVal value As String)
 
             'check if there's an image
             If _sourceImage Is Nothing Then Exit Property
 
             ' Any first field other than "Design" leaves the spec and every rectangle unchanged.
-            Select Case _show.Split(";"c)(0)
+            Select Case value.Split(";"c)(0)
                 Case "Design"
                     'check if a valid design is found
-                    _sliceSpec = _show
+                    _sliceSpec = value
                 Case Else
                     Exit Property
             End Select
@@ -249,7 +249,7 @@ Partial Public NotInheritable Class SlicedImagePanel
             Dim edge As Integer
             ' A missing second field or a non-numeric one throws here, after _sliceSpec already
             ' holds the new text.
-            edge = _show.Split(";"c)(1)
+            edge = value.Split(";"c)(1)
             'check boundaries
             If edge < 0 Or edge > 50 Then
                 ' An edge outside 0..50 falls back to 25, not to the nearest limit. The stored
@@ -315,16 +315,16 @@ Partial Public NotInheritable Class SlicedImagePanel
         End Get
         Set(ByVal val As Integer)
             If val = 99 Then
-                Using idk As New HudLayoutForm
-                    laddAll(idk, "Minimum")
+                Using dialog As New HudLayoutForm
+                    LoadBoxes(dialog, "Minimum")
 
                     ' Cancel discards whatever was typed in the boxes, and the source rectangles stay
                     ' as they were.
-                    If idk.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+                    If dialog.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
                         Exit Property
                     End If
 
-                    apply(idk, "Minimum")
+                    ApplyBoxes(dialog, "Minimum")
 
                     'update
                     _targetControl.Invalidate()
@@ -340,16 +340,16 @@ Partial Public NotInheritable Class SlicedImagePanel
         Set(ByVal val As Integer)
             'tricks the designer
             If val = 99 Then
-                Using idk As New HudLayoutForm
-                    laddAll(idk, "Maximum")
+                Using dialog As New HudLayoutForm
+                    LoadBoxes(dialog, "Maximum")
 
                     ' Cancel discards whatever was typed in the boxes, and the target rectangles stay
                     ' as they were.
-                    If idk.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+                    If dialog.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
                         Exit Property
                     End If
 
-                    apply(idk, "Maximum")
+                    ApplyBoxes(dialog, "Maximum")
 
                     'update
                     _targetControl.Invalidate()
@@ -360,13 +360,13 @@ Partial Public NotInheritable Class SlicedImagePanel
 
 #Region "Designer"
     ''' <summary>
-    ''' Each box must hold "x;y;w;h", the same layout laddAll writes. The boxes are applied one by
+    ''' Each box must hold "x;y;w;h", the same layout LoadBoxes writes. The boxes are applied one by
     ''' one, so a bad box throws after the earlier rectangles have already been replaced.
     ''' </summary>
-    Private Sub apply(ByVal SF As HudLayoutForm, ByVal clicked As String)
-        If clicked = "Minimum" Then
+    Private Sub ApplyBoxes(ByVal dialog As HudLayoutForm, ByVal view As String)
+        If view = "Minimum" Then
             'saving the position and size of every picture
-            With SF
+            With dialog
                 Dim arr() As Object = .BottomRightBox.Text.Split(";"c)
                 SourceBottomRight = New Rectangle(CInt(arr(0)), CInt(arr(1)), CInt(arr(2)), CInt(arr(3)))
 
@@ -394,10 +394,10 @@ Partial Public NotInheritable Class SlicedImagePanel
                 arr = .TopLeftBox.Text.Split(";"c)
                 SourceTopLeft = New Rectangle(CInt(arr(0)), CInt(arr(1)), CInt(arr(2)), CInt(arr(3)))
 
-                RemoveHandler .Canvas.Paint, AddressOf paintpoints
+                RemoveHandler .Canvas.Paint, AddressOf PaintTargetArea
             End With
-        ElseIf clicked = "Maximum" Then
-            With SF
+        ElseIf view = "Maximum" Then
+            With dialog
                 Dim arr() As Object = .BottomRightBox.Text.Split(";"c)
                 TargetBottomRight = New Rectangle(CInt(arr(0)), CInt(arr(1)), CInt(arr(2)), CInt(arr(3)))
 
@@ -425,7 +425,7 @@ Partial Public NotInheritable Class SlicedImagePanel
                 arr = .TopLeftBox.Text.Split(";"c)
                 TargetTopLeft = New Rectangle(CInt(arr(0)), CInt(arr(1)), CInt(arr(2)), CInt(arr(3)))
 
-                RemoveHandler .Canvas.Paint, AddressOf paintpoints
+                RemoveHandler .Canvas.Paint, AddressOf PaintTargetArea
             End With
         End If
     End Sub
@@ -434,7 +434,7 @@ Partial Public NotInheritable Class SlicedImagePanel
     ''' This fills an area the size of the target control starting at the canvas origin. If the
     ''' target control is Nothing, the error is skipped and nothing is drawn.
     ''' </summary>
-    Private Sub paintpoints(ByVal sender As Object, e As PaintEventArgs)
+    Private Sub PaintTargetArea(ByVal sender As Object, e As PaintEventArgs)
         On Error Resume Next
         e.Graphics.FillRectangle(Brushes.Red, New Rectangle(0, 0, _targetControl.Width, _targetControl.Height))
 
@@ -442,11 +442,11 @@ Partial Public NotInheritable Class SlicedImagePanel
 
     ''' <summary>
     ''' "Minimum" loads the source rectangles and "Maximum" loads the target rectangles into the
-    ''' same boxes. The text format must match what apply parses.
+    ''' same boxes. The text format must match what ApplyBoxes parses.
     ''' </summary>
-    Private Sub laddAll(ByVal SF As HudLayoutForm, ByVal clicked As String)
-        If clicked = "Minimum" Then
-            With SF
+    Private Sub LoadBoxes(ByVal dialog As HudLayoutForm, ByVal view As String)
+        If view = "Minimum" Then
+            With dialog
                 .Canvas.BackgroundImage = _sourceImage
                 'insert text data into settings
                 .BottomRightBox.Text = SourceBottomRight.X & ";" & SourceBottomRight.Y & ";" & SourceBottomRight.Width & ";" & SourceBottomRight.Height
@@ -459,11 +459,11 @@ Partial Public NotInheritable Class SlicedImagePanel
                 .TopLeftBox.Text = SourceTopLeft.X & ";" & SourceTopLeft.Y & ";" & SourceTopLeft.Width & ";" & SourceTopLeft.Height
                 .TopRightBox.Text = SourceTopRight.X & ";" & SourceTopRight.Y & ";" & SourceTopRight.Width & ";" & SourceTopRight.Height
             End With
-        ElseIf clicked = "Maximum" Then
+        ElseIf view = "Maximum" Then
             ' Only the target view paints over the canvas. Each call adds the handler to the new
             ' dialog's canvas.
-            AddHandler SF.Canvas.Paint, AddressOf paintpoints
-            With SF
+            AddHandler dialog.Canvas.Paint, AddressOf PaintTargetArea
+            With dialog
                 .Canvas.BackgroundImage = _sourceImage
                 'insert text data into settings
                 .BottomRightBox.Text = TargetBottomRight.X & ";" & TargetBottomRight.Y & ";" & TargetBottomRight.Width & ";" & TargetBottomRight.Height
