@@ -10,27 +10,27 @@ Friend NotInheritable Class HudLayoutForm
 
 #Region "You can modify only from here to end"
 
-    Private Sub Lateral(ByVal sender As Object, ByVal e As System.EventArgs) Handles TopLeftBox.TextChanged, MiddleLeftBox.TextChanged, BottomLeftBox.TextChanged, _
+    Private Sub MoveCell(ByVal sender As Object, ByVal e As System.EventArgs) Handles TopLeftBox.TextChanged, MiddleLeftBox.TextChanged, BottomLeftBox.TextChanged, _
     TopRightBox.TextChanged, MiddleRightBox.TextChanged, BottomRightBox.TextChanged, _
     TopCenterBox.TextChanged, MiddleCenterBox.TextChanged, BottomCenterBox.TextChanged ' Shows rectangles on form when we change value into textboxes
         ' Errors jump to eh and are ignored, so half-typed text like "10;20" moves the panel, then
         ' stops at the first missing or non-numeric field.
         On Error GoTo eh
-        Dim Dat1, Dat2() As String
-        Dat1 = CType(sender, TextBox).Text
-        Dat2 = Dat1.Split(";"c)
+        Dim text, fields() As String
+        text = CType(sender, TextBox).Text
+        fields = text.Split(";"c)
         ' Each box's Name ("TxtHG" and so on) maps to a preview panel by swapping "Txt" for "Pan".
         ' Renaming either control makes IndexOfKey return -1, and the error is silently swallowed.
         With DirectCast(Canvas.Controls(Canvas.Controls.IndexOfKey(CType(sender, TextBox).Name.Replace("Txt", "Pan"))), Panel)
-            .Left = Dat2(0)
-            .Top = Dat2(1)
-            .Width = Dat2(2)
-            .Height = Dat2(3)
+            .Left = fields(0)
+            .Top = fields(1)
+            .Width = fields(2)
+            .Height = fields(3)
         End With
 eh:
     End Sub
 
-    Private Sub AddXY(ByVal sender As Object, ByVal e As KeyEventArgs) Handles TopLeftBox.KeyDown, MiddleLeftBox.KeyDown, BottomLeftBox.KeyDown, _
+    Private Sub StepNumber(ByVal sender As Object, ByVal e As KeyEventArgs) Handles TopLeftBox.KeyDown, MiddleLeftBox.KeyDown, BottomLeftBox.KeyDown, _
     TopRightBox.KeyDown, MiddleRightBox.KeyDown, BottomRightBox.KeyDown, _
     TopCenterBox.KeyDown, MiddleCenterBox.KeyDown, BottomCenterBox.KeyDown ' change values into textboxes with arrow up and down pressing
         On Error GoTo eh
@@ -54,33 +54,33 @@ eh:
 eh:
     End Sub
 
-    Private Sub saveiniview(ByVal sender As Object, ByVal e As System.EventArgs) Handles SaveButton.Click 'Save actual layout to .ini
+    Private Sub SaveLayout(ByVal sender As Object, ByVal e As System.EventArgs) Handles SaveButton.Click 'Save actual layout to .ini
         If SaveDialog.ShowDialog = DialogResult.Cancel Then Exit Sub
-        Dim cw As IniWriteRequest = New IniWriteRequest
-        cw.FileName = SaveDialog.FileName
-        cw.PropertyMode = ConversionMode.Version : cw.SectionMode = ConversionMode.Version : cw.ValueMode = ConversionMode.Version
-        cw.Section = "Welreto Anti-Cheat Launcher"
+        Dim writer As IniWriteRequest = New IniWriteRequest
+        writer.FileName = SaveDialog.FileName
+        writer.PropertyMode = ConversionMode.Version : writer.SectionMode = ConversionMode.Version : writer.ValueMode = ConversionMode.Version
+        writer.Section = "Welreto Anti-Cheat Launcher"
         For i As Integer = 0 To Me.Controls.Count - 1
             ' Only the nine "Txt" boxes are written, each keyed by its Name.
             If Microsoft.VisualBasic.Left(Controls(i).Name, 3) = "Txt" Then
-                cw.Property = Controls(i).Name
-                cw.Value = Controls(i).Text
-                INIWriterReaderEngine.WriteIniEntry(cw)
+                writer.Property = Controls(i).Name
+                writer.Value = Controls(i).Text
+                INIWriterReaderEngine.WriteIniEntry(writer)
             End If
         Next
     End Sub
 
-    Private Sub LoadViewIni(ByVal sender As Object, ByVal e As System.EventArgs) Handles LoadButton.Click 'Load a layout of ini file
+    Private Sub LoadLayout(ByVal sender As Object, ByVal e As System.EventArgs) Handles LoadButton.Click 'Load a layout of ini file
         If LoadDialog.ShowDialog = DialogResult.Cancel Then Exit Sub
-        Dim cr As IniReadRequest = New IniReadRequest
-        cr.FileName = LoadDialog.FileName
-        cr.PropertyMode = ConversionMode.Version : cr.SectionMode = ConversionMode.Version : cr.ValueMode = ConversionMode.Version
-        cr.Section = "Welreto Anti-Cheat Launcher"
+        Dim reader As IniReadRequest = New IniReadRequest
+        reader.FileName = LoadDialog.FileName
+        reader.PropertyMode = ConversionMode.Version : reader.SectionMode = ConversionMode.Version : reader.ValueMode = ConversionMode.Version
+        reader.Section = "Welreto Anti-Cheat Launcher"
         For i As Integer = 0 To Me.Controls.Count - 1
             If Microsoft.VisualBasic.Left(Controls(i).Name, 3) = "Txt" Then
-                cr.Property = Controls(i).Name
-                ' Setting Text raises TextChanged, which redraws the preview through Lateral.
-                Controls(i).Text = INIWriterReaderEngine.ReadIniEntry(cr)
+                reader.Property = Controls(i).Name
+                ' Setting Text raises TextChanged, which redraws the preview through MoveCell.
+                Controls(i).Text = INIWriterReaderEngine.ReadIniEntry(reader)
             End If
         Next
     End Sub
