@@ -147,16 +147,16 @@ UnExpectedError:
         Next
         Dim Result2 As String = String.Empty
         For i As Double = 0 To Str.ToString.Length - 1
-            StrArr(i) = SDenc(AscW(StrArr(i)))
+            StrArr(i) = ToDigitCode(AscW(StrArr(i)))
             Result2 += StrArr(i)
         Next
 
-        Return SAdd(Result2)
+        Return DigitsToHex(Result2)
 UnexpectedError:
         Err.Raise(517, "[Welreto Encryption]", "This string can not be recoding.")
     End Function
 
-    Private Function SAdd(ByVal a As String) As String
+    Private Function DigitsToHex(ByVal a As String) As String
         Dim Result As String = String.Empty
         For i As Double = 0 To a.Length - 1 Step 3
             Result += (Hex(CDbl(Mid(a, i + 1, 3))))
@@ -164,7 +164,7 @@ UnexpectedError:
         Return Result
     End Function
 
-    Private Function SDenc(ByVal a As Integer) As String
+    Private Function ToDigitCode(ByVal a As Integer) As String
         Select Case a.ToString.Length
             Case 2 : Return "9" & a.ToString
             Case 1 : Return "80" & a.ToString
@@ -178,7 +178,7 @@ UnexpectedError:
         Dim B() As String
         Dim Temp As String = String.Empty
         Dim Result2 As String = String.Empty
-        Temp = SLess(a)
+        Temp = HexToDigits(a)
         Dim Len1 As Double = Temp.ToString.Length
         k = 0
         For i As Double = 0 To Len1 - 1 Step 3
@@ -187,7 +187,7 @@ UnexpectedError:
             k = k + 1
         Next
         For i As Double = 0 To k - 1
-            B(i) = SConv(B(i))
+            B(i) = FromDigitCode(B(i))
             B(i) = Chr(B(i))
             Result2 += B(i)
         Next
@@ -197,7 +197,7 @@ UnexpectedError:
         Err.Raise(518, "[Welreto Encryption]", "This string can not be derecoding.")
     End Function
 
-    Private Function SLess(ByVal a As String) As String
+    Private Function HexToDigits(ByVal a As String) As String
         Dim Result As String = String.Empty
         For i As Double = 0 To a.Length - 1 Step 3
             Dim x As String = Mid(a, i + 1, 3)
@@ -206,7 +206,7 @@ UnexpectedError:
         Return Result
     End Function
 
-    Private Function SConv(ByVal a As String) As Integer
+    Private Function FromDigitCode(ByVal a As String) As Integer
         Dim Pre As String = Left(a, 1)
         If Pre = "9" Then Return Mid(a, 2, 2)
         If Pre = "8" Then Return Mid(a, 3, 1)
@@ -228,7 +228,7 @@ UnexpectedError:
             For ix = 0 To c.Length - 1
                 Result2 += c(ix)
             Next
-            Result2 = ReOrder(Result2, 3, 16)
+            Result2 = RotateRight(Result2, 3, 16)
             Dim Result3 As Integer = CInt(BaseConverter.ParseInBase(Result2, 2))
             Result += ChrW(Result3)
         Next
@@ -243,7 +243,7 @@ UnexpectedError:
             Dim Result1 As Integer = AscW(Chara1)
             Dim Result2 As String = BaseConverter.ToBaseString(Result1, 2)
             Result2 = StrDup(16 - Result2.Length, "0") & Result2
-            Result2 = ReOrder2(Result2, 3, 16)
+            Result2 = RotateLeft(Result2, 3, 16)
             Dim c() As Char
             c = Result2.ToCharArray
             c(i Mod 8) = Abs(CInt(c(i Mod 8).ToString) - 1).ToString
@@ -258,7 +258,7 @@ UnexpectedError:
         Return Result
     End Function
 
-    Private Shared Function ReOrder(ByVal a As String, ByVal len As Integer, ByVal Max As Integer) As String
+    Private Shared Function RotateRight(ByVal a As String, ByVal len As Integer, ByVal Max As Integer) As String
         Dim Result2 As String
         Result2 = a
         Dim Temp As String
@@ -270,7 +270,7 @@ UnexpectedError:
         Return Result2
     End Function
 
-    Private Shared Function ReOrder2(ByVal a As String, ByVal len As Integer, ByVal Max As Integer) As String
+    Private Shared Function RotateLeft(ByVal a As String, ByVal len As Integer, ByVal Max As Integer) As String
         Dim Result2 As String
         Result2 = a
         Dim Temp As String
@@ -375,8 +375,8 @@ UnexpectedError:
         End Select
     End Function
 
-    Private Shared Function ConvertStringToInt(ByVal lyrics As Object) As Integer
-        Select Case lyrics
+    Private Shared Function ConvertStringToInt(ByVal letter As Object) As Integer
+        Select Case letter
             Case "p" : Return -10
             Case "q" : Return -9
             Case "r" : Return -8
