@@ -25,10 +25,10 @@ Option Explicit On
 
 	Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
 
-	Private Function TaskBarAutoHide() As Short
-		Dim Long_ABD As TaskbarController.AppBarData 'Appbardata structure
+	Private Function GetTaskbarState() As Short
+		Dim data As TaskbarController.AppBarData 'Appbardata structure
 
-		TaskBarAutoHide = CShort(TaskbarController.SHAppBarMessage(4, Long_ABD))
+		GetTaskbarState = CShort(TaskbarController.SHAppBarMessage(4, data))
 
 	End Function
 
@@ -41,17 +41,17 @@ Option Explicit On
 	End Function
 
 	Private Sub SetTaskbarState(ByRef windowHandle As IntPtr, ByRef state As Integer)
-		Dim Long_ABD As TaskbarController.AppBarData 'Appbardata structure
-		Dim Short_Return As Integer
+		Dim data As TaskbarController.AppBarData 'Appbardata structure
+		Dim result As Integer
 
-		Long_ABD.CbSize = Runtime.InteropServices.Marshal.SizeOf(Long_ABD)
-		Long_ABD.WindowHandle = windowHandle
-		Long_ABD.LParam = New IntPtr(state)
+		data.CbSize = Runtime.InteropServices.Marshal.SizeOf(data)
+		data.WindowHandle = windowHandle
+		data.LParam = New IntPtr(state)
 
-		Short_Return = TaskbarController.SHAppBarMessage(10, Long_ABD)
+		result = TaskbarController.SHAppBarMessage(10, data)
 
 		' A zero return is reported in a message box only. No exception is raised.
-		If Short_Return = 0 Then
+		If result = 0 Then
 			MsgBox(ResourceStrings.GetString(-1015024685), MsgBoxStyle.Critical, ResourceStrings.GetString(-1015024861))
 		End If
 	End Sub
@@ -59,7 +59,7 @@ Option Explicit On
 	Public Function IsAlwaysOnTop() As Boolean
 		' Only bit 2 (always on top) matters: 2 and 3 give True, 0 and 1 give False. Any other
 		' value falls through and returns the default False.
-		Select Case TaskBarAutoHide()
+		Select Case GetTaskbarState()
 			Case 0
 				IsAlwaysOnTop = False
 			Case 2
@@ -71,13 +71,13 @@ Option Explicit On
 		End Select
 	End Function
 
-	Public Sub SetAlwaysOnTop(ByVal a As Boolean)
+	Public Sub SetAlwaysOnTop(ByVal alwaysOnTop As Boolean)
 		Dim state As Integer
 		state = 0
 
 		' True converts to -1, so Abs times 2 gives 2 (always on top) and False gives 0. The
 		' auto-hide bit (1) is never set here, so it is cleared either way.
-		state = CShort(Math.Abs(CShort(a)) * 2)
+		state = CShort(Math.Abs(CShort(alwaysOnTop)) * 2)
 
 		SetTaskbarState(FindTaskbarWindow(), state)
 
