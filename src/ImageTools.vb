@@ -97,10 +97,10 @@ Public NotInheritable Class ImageTools
         g.Clear(Color.Transparent)
         g.DrawImage(bm, New Rectangle(0, 0, w, h), New Rectangle(0, 0, w, h), GraphicsUnit.Pixel)
 
-        c1 = CType(img, Bitmap).GetPixel(w - 1, 0)
-        c2 = CType(img, Bitmap).GetPixel(w - 1, h - 1)
-        c3 = CType(img, Bitmap).GetPixel(0, h - 1)
-        c4 = CType(img, Bitmap).GetPixel(0, 0)
+        c1 = img.GetPixel(w - 1, 0)
+        c2 = img.GetPixel(w - 1, h - 1)
+        c3 = img.GetPixel(0, h - 1)
+        c4 = img.GetPixel(0, 0)
 
         Using p As New Pen(c), b As Brush = p.Brush : g.FillRectangle(b, 0, 0, w, h) : End Using
         g.Dispose()
@@ -109,13 +109,13 @@ Public NotInheritable Class ImageTools
         ' bottom-right, bottom-left, top-left, picks the corner whose filled colour is then made
         ' transparent. If no corner was transparent, nothing is made transparent.
         If c1.A = 0 Then
-            CType(img, Bitmap).MakeTransparent(CType(img, Bitmap).GetPixel(w - 1, 0))
+            img.MakeTransparent(img.GetPixel(w - 1, 0))
         ElseIf c2.A = 0 Then
-            CType(img, Bitmap).MakeTransparent(CType(img, Bitmap).GetPixel(w - 1, h - 1))
+            img.MakeTransparent(img.GetPixel(w - 1, h - 1))
         ElseIf c3.A = 0 Then
-            CType(img, Bitmap).MakeTransparent(CType(img, Bitmap).GetPixel(0, h - 1))
+            img.MakeTransparent(img.GetPixel(0, h - 1))
         ElseIf c4.A = 0 Then
-            CType(img, Bitmap).MakeTransparent(CType(img, Bitmap).GetPixel(0, 0))
+            img.MakeTransparent(img.GetPixel(0, 0))
         End If
 
         MakeColorTransparent = img
