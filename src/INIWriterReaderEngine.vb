@@ -153,7 +153,7 @@ NotScramble:
     ''' the three strings.
     ''' </summary>
     Public NotInheritable Class IniWriteRequest
-        Private StrValeWriteResult As String = String.Empty
+        Private StrValueWriter As String = String.Empty
         Private StrKeyWriter As String = String.Empty
         Private StrPathWriter As String = String.Empty
         Private StrSectionWriter As String = String.Empty
@@ -165,22 +165,22 @@ NotScramble:
         ''' PropertyMode, SectionMode and ValueMode to pick a conversion each.
         ''' </summary>
         Public Sub New()
-            StrValeWriteResult = String.Empty : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = String.Empty : StrPathWriter = String.Empty : StrSectionWriter = String.Empty
+            StrValueWriter = String.Empty : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = String.Empty : StrPathWriter = String.Empty : StrSectionWriter = String.Empty
         End Sub
         Public Sub New(ByVal Section As String)
-            StrValeWriteResult = String.Empty : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = String.Empty : StrPathWriter = String.Empty : StrSectionWriter = Section
+            StrValueWriter = String.Empty : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = String.Empty : StrPathWriter = String.Empty : StrSectionWriter = Section
         End Sub
-        Public Sub New(ByVal Section As String, ByVal ValueToWrite As String)
-            StrValeWriteResult = ValueToWrite : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = String.Empty : StrPathWriter = String.Empty : StrSectionWriter = Section
+        Public Sub New(ByVal Section As String, ByVal value As String)
+            StrValueWriter = value : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = String.Empty : StrPathWriter = String.Empty : StrSectionWriter = Section
         End Sub
-        Public Sub New(ByVal Section As String, ByVal ValueToWrite As String, ByVal NameOfKeyName As String)
-            StrValeWriteResult = ValueToWrite : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = NameOfKeyName : StrPathWriter = String.Empty : StrSectionWriter = Section
+        Public Sub New(ByVal Section As String, ByVal value As String, ByVal propertyName As String)
+            StrValueWriter = value : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = propertyName : StrPathWriter = String.Empty : StrSectionWriter = Section
         End Sub
-        Public Sub New(ByVal Section As String, ByVal ValueToWrite As String, ByVal NameOfKeyName As String, ByVal PathOfCfgFile As String)
-            StrValeWriteResult = ValueToWrite : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = NameOfKeyName : StrPathWriter = PathOfCfgFile : StrSectionWriter = Section
+        Public Sub New(ByVal Section As String, ByVal value As String, ByVal propertyName As String, ByVal fileName As String)
+            StrValueWriter = value : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = propertyName : StrPathWriter = fileName : StrSectionWriter = Section
         End Sub
-        Public Sub New(ByVal Section As String, ByVal ValueToWrite As String, ByVal NameOfKeyName As String, ByVal PathOfCfgFile As String, ByVal cfgFolder As ConversionMode)
-            StrValeWriteResult = ValueToWrite : eWriterReadFunc = cfgFolder : swriterModFunc = cfgFolder : sWriteResultMod = cfgFolder : StrKeyWriter = NameOfKeyName : StrPathWriter = PathOfCfgFile : StrSectionWriter = Section
+        Public Sub New(ByVal Section As String, ByVal value As String, ByVal propertyName As String, ByVal fileName As String, ByVal mode As ConversionMode)
+            StrValueWriter = value : eWriterReadFunc = mode : swriterModFunc = mode : sWriteResultMod = mode : StrKeyWriter = propertyName : StrPathWriter = fileName : StrSectionWriter = Section
         End Sub
         Property [Property]() As String
             Get
@@ -200,10 +200,10 @@ NotScramble:
         End Property
         Property Value() As String
             Get
-                Return StrValeWriteResult
+                Return StrValueWriter
             End Get
             Set(ByVal Value As String)
-                StrValeWriteResult = Value
+                StrValueWriter = Value
             End Set
         End Property
         Property FileName() As String
@@ -240,53 +240,52 @@ NotScramble:
         End Property
     End Class
     ''' <summary>
-    ''' Holds one read. StrINIResult holds the file path, exposed as FileName, not a read
-    ''' result. All modes start at 0 in every constructor.
+    ''' Holds one read. All modes start at 0 in every constructor.
     ''' </summary>
     Public NotInheritable Class IniReadRequest
-        Private StrParse4Key As String = String.Empty
-        Private StrINIResult As String = String.Empty
-        Private StrParse4Sec As String = String.Empty
+        Private StrKeyReader As String = String.Empty
+        Private StrPathReader As String = String.Empty
+        Private StrSectionReader As String = String.Empty
         Private eReaderReadInputFunc As ConversionMode = 0
         Private eReaderReadInputSec As ConversionMode = 0
         Private eReaderReadResultMod As ConversionMode = 0
         Public Sub New()
-            StrParse4Key = String.Empty : eReaderReadInputFunc = 0 : eReaderReadInputSec = 0 : eReaderReadResultMod = 0 : StrINIResult = String.Empty : StrParse4Sec = String.Empty
+            StrKeyReader = String.Empty : eReaderReadInputFunc = 0 : eReaderReadInputSec = 0 : eReaderReadResultMod = 0 : StrPathReader = String.Empty : StrSectionReader = String.Empty
         End Sub
         Public Sub New(ByVal Section As String)
-            StrParse4Key = String.Empty : eReaderReadInputFunc = 0 : eReaderReadInputSec = 0 : eReaderReadResultMod = 0 : StrINIResult = String.Empty : StrParse4Sec = Section
+            StrKeyReader = String.Empty : eReaderReadInputFunc = 0 : eReaderReadInputSec = 0 : eReaderReadResultMod = 0 : StrPathReader = String.Empty : StrSectionReader = Section
         End Sub
-        Public Sub New(ByVal Section As String, ByVal Parse4keyname As String)
-            StrParse4Key = Parse4keyname : eReaderReadInputFunc = 0 : eReaderReadInputSec = 0 : eReaderReadResultMod = 0 : StrINIResult = String.Empty : StrParse4Sec = Section
+        Public Sub New(ByVal Section As String, ByVal propertyName As String)
+            StrKeyReader = propertyName : eReaderReadInputFunc = 0 : eReaderReadInputSec = 0 : eReaderReadResultMod = 0 : StrPathReader = String.Empty : StrSectionReader = Section
         End Sub
-        Public Sub New(ByVal Section As String, ByVal Parse4keyname As String, ByVal PathOfCfgFile As String)
-            StrParse4Key = Parse4keyname : eReaderReadInputFunc = 0 : eReaderReadInputSec = 0 : eReaderReadResultMod = 0 : StrINIResult = PathOfCfgFile : StrParse4Sec = Section
+        Public Sub New(ByVal Section As String, ByVal propertyName As String, ByVal fileName As String)
+            StrKeyReader = propertyName : eReaderReadInputFunc = 0 : eReaderReadInputSec = 0 : eReaderReadResultMod = 0 : StrPathReader = fileName : StrSectionReader = Section
         End Sub
-        Public Sub New(ByVal Section As String, ByVal Parse4keyname As String, ByVal PathOfCfgFile As String, ByVal ModifierFunc As ConversionMode)
-            StrParse4Key = Parse4keyname : eReaderReadInputFunc = 0 : eReaderReadInputSec = 0 : eReaderReadResultMod = 0 : StrINIResult = PathOfCfgFile : StrParse4Sec = Section
+        Public Sub New(ByVal Section As String, ByVal propertyName As String, ByVal fileName As String, ByVal mode As ConversionMode)
+            StrKeyReader = propertyName : eReaderReadInputFunc = 0 : eReaderReadInputSec = 0 : eReaderReadResultMod = 0 : StrPathReader = fileName : StrSectionReader = Section
         End Sub
         Property [Property]() As String
             Get
-                Return StrParse4Key
+                Return StrKeyReader
             End Get
             Set(ByVal Value As String)
-                StrParse4Key = Value
+                StrKeyReader = Value
             End Set
         End Property
         Property Section() As String
             Get
-                Return StrParse4Sec
+                Return StrSectionReader
             End Get
             Set(ByVal Value As String)
-                StrParse4Sec = Value
+                StrSectionReader = Value
             End Set
         End Property
         Property FileName() As String
             Get
-                Return StrINIResult
+                Return StrPathReader
             End Get
             Set(ByVal Value As String)
-                StrINIResult = Value
+                StrPathReader = Value
             End Set
         End Property
         Property PropertyMode() As ConversionMode
