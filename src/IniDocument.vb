@@ -34,21 +34,21 @@ Public NotInheritable Class IniDocument
             .FileName = FilePath
         End With
 
-        Dim stage As Integer = 0
+        Dim sectionCount As Integer = 0
         ' The header key holds the section count that SaveToFile writes under the same two
         ' resource keys.
         Reader.Section = ResourceStrings.GetString(-1015028698)
         Reader.Property = ResourceStrings.GetString(-1015028710)
 
-        stage = CInt(INIWriterReaderEngine.ReadIniEntry(Reader))
+        sectionCount = CInt(INIWriterReaderEngine.ReadIniEntry(Reader))
 
-        For s As Integer = 0 To stage - 1
+        For s As Integer = 0 To sectionCount - 1
             ' For s greater than 0, Reader.Section still names the cell section of s - 1, so the
             ' name is read from there. SaveToFile writes it in the same order, so the two loops
             ' must change together.
             Reader.Property = ResourceStrings.GetString(-1015028623) + CStr(s)
-            Dim LA As String = INIWriterReaderEngine.ReadIniEntry(Reader)
-            Dim tmpSec As IniSection = New IniSection(LA)
+            Dim sectionName As String = INIWriterReaderEngine.ReadIniEntry(Reader)
+            Dim tmpSec As IniSection = New IniSection(sectionName)
             Reader.Section = ResourceStrings.GetString(-1015028609) + CType(s, String)
             Reader.Property = ResourceStrings.GetString(-1015028654)
 
@@ -87,10 +87,10 @@ Public NotInheritable Class IniDocument
 
             sbcnt = 0
             rwcnt = 0
-            LA = Nothing
+            sectionName = Nothing
         Next s
 
-        stage = 0
+        sectionCount = 0
 
         Reader = Nothing
         IniFileGuard.RevokeFileIOPermission(FilePath)
@@ -104,7 +104,7 @@ Public NotInheritable Class IniDocument
         FilePath = file
 
         Dim Writer As IniWriteRequest
-        Dim stage As Integer
+        Dim sectionCount As Integer
 
         If FileIO.FileSystem.FileExists(FilePath) Then
             Try
@@ -121,13 +121,13 @@ Public NotInheritable Class IniDocument
         End With
 
         ' LoadFromFile reads exactly this many sections back.
-        stage = Sections.Count
+        sectionCount = Sections.Count
         Writer.Section = ResourceStrings.GetString(-1015028698)
         Writer.Property = ResourceStrings.GetString(-1015028710)
-        Writer.Value = CStr(stage)
+        Writer.Value = CStr(sectionCount)
         INIWriterReaderEngine.WriteIniEntry(Writer)
 
-        For s As Integer = 0 To stage - 1
+        For s As Integer = 0 To sectionCount - 1
             ' Mirrors LoadFromFile: for s greater than 0 this name goes into the cell section of s
             ' - 1 that Writer.Section still names.
             Writer.Property = ResourceStrings.GetString(-1015028623) + CStr(s)
@@ -166,7 +166,7 @@ Public NotInheritable Class IniDocument
             Next
         Next s
 
-        stage = 0
+        sectionCount = 0
 
         Writer = Nothing
         IniFileGuard.RevokeFileIOPermission(FilePath)
