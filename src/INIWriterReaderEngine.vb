@@ -157,30 +157,30 @@ NotScramble:
         Private StrKeyWriter As String = String.Empty
         Private StrPathWriter As String = String.Empty
         Private StrSectionWriter As String = String.Empty
-        Private eWriterReadFunc As ConversionMode = 0
-        Private swriterModFunc As ConversionMode = 0
-        Private sWriteResultMod As ConversionMode = 0
+        Private eKeyWriterMode As ConversionMode = 0
+        Private eSectionWriterMode As ConversionMode = 0
+        Private eValueWriterMode As ConversionMode = 0
         ''' <summary>
         ''' The constructor with a mode sets all three modes to it; the others set them to 0. Set
         ''' PropertyMode, SectionMode and ValueMode to pick a conversion each.
         ''' </summary>
         Public Sub New()
-            StrValueWriter = String.Empty : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = String.Empty : StrPathWriter = String.Empty : StrSectionWriter = String.Empty
+            StrValueWriter = String.Empty : eKeyWriterMode = 0 : eSectionWriterMode = 0 : eValueWriterMode = 0 : StrKeyWriter = String.Empty : StrPathWriter = String.Empty : StrSectionWriter = String.Empty
         End Sub
         Public Sub New(ByVal Section As String)
-            StrValueWriter = String.Empty : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = String.Empty : StrPathWriter = String.Empty : StrSectionWriter = Section
+            StrValueWriter = String.Empty : eKeyWriterMode = 0 : eSectionWriterMode = 0 : eValueWriterMode = 0 : StrKeyWriter = String.Empty : StrPathWriter = String.Empty : StrSectionWriter = Section
         End Sub
         Public Sub New(ByVal Section As String, ByVal value As String)
-            StrValueWriter = value : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = String.Empty : StrPathWriter = String.Empty : StrSectionWriter = Section
+            StrValueWriter = value : eKeyWriterMode = 0 : eSectionWriterMode = 0 : eValueWriterMode = 0 : StrKeyWriter = String.Empty : StrPathWriter = String.Empty : StrSectionWriter = Section
         End Sub
         Public Sub New(ByVal Section As String, ByVal value As String, ByVal propertyName As String)
-            StrValueWriter = value : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = propertyName : StrPathWriter = String.Empty : StrSectionWriter = Section
+            StrValueWriter = value : eKeyWriterMode = 0 : eSectionWriterMode = 0 : eValueWriterMode = 0 : StrKeyWriter = propertyName : StrPathWriter = String.Empty : StrSectionWriter = Section
         End Sub
         Public Sub New(ByVal Section As String, ByVal value As String, ByVal propertyName As String, ByVal fileName As String)
-            StrValueWriter = value : eWriterReadFunc = 0 : swriterModFunc = 0 : sWriteResultMod = 0 : StrKeyWriter = propertyName : StrPathWriter = fileName : StrSectionWriter = Section
+            StrValueWriter = value : eKeyWriterMode = 0 : eSectionWriterMode = 0 : eValueWriterMode = 0 : StrKeyWriter = propertyName : StrPathWriter = fileName : StrSectionWriter = Section
         End Sub
         Public Sub New(ByVal Section As String, ByVal value As String, ByVal propertyName As String, ByVal fileName As String, ByVal mode As ConversionMode)
-            StrValueWriter = value : eWriterReadFunc = mode : swriterModFunc = mode : sWriteResultMod = mode : StrKeyWriter = propertyName : StrPathWriter = fileName : StrSectionWriter = Section
+            StrValueWriter = value : eKeyWriterMode = mode : eSectionWriterMode = mode : eValueWriterMode = mode : StrKeyWriter = propertyName : StrPathWriter = fileName : StrSectionWriter = Section
         End Sub
         Property [Property]() As String
             Get
@@ -216,26 +216,26 @@ NotScramble:
         End Property
         Property PropertyMode() As ConversionMode
             Get
-                Return eWriterReadFunc
+                Return eKeyWriterMode
             End Get
             Set(ByVal Value As ConversionMode)
-                eWriterReadFunc = Value
+                eKeyWriterMode = Value
             End Set
         End Property
         Property SectionMode() As ConversionMode
             Get
-                Return swriterModFunc
+                Return eSectionWriterMode
             End Get
             Set(ByVal Value As ConversionMode)
-                swriterModFunc = Value
+                eSectionWriterMode = Value
             End Set
         End Property
         Property ValueMode() As ConversionMode
             Get
-                Return sWriteResultMod
+                Return eValueWriterMode
             End Get
             Set(ByVal Value As ConversionMode)
-                sWriteResultMod = Value
+                eValueWriterMode = Value
             End Set
         End Property
     End Class
@@ -246,23 +246,23 @@ NotScramble:
         Private StrKeyReader As String = String.Empty
         Private StrPathReader As String = String.Empty
         Private StrSectionReader As String = String.Empty
-        Private eReaderReadInputFunc As ConversionMode = 0
-        Private eReaderReadInputSec As ConversionMode = 0
-        Private eReaderReadResultMod As ConversionMode = 0
+        Private eKeyReaderMode As ConversionMode = 0
+        Private eSectionReaderMode As ConversionMode = 0
+        Private eValueReaderMode As ConversionMode = 0
         Public Sub New()
-            StrKeyReader = String.Empty : eReaderReadInputFunc = 0 : eReaderReadInputSec = 0 : eReaderReadResultMod = 0 : StrPathReader = String.Empty : StrSectionReader = String.Empty
+            StrKeyReader = String.Empty : eKeyReaderMode = 0 : eSectionReaderMode = 0 : eValueReaderMode = 0 : StrPathReader = String.Empty : StrSectionReader = String.Empty
         End Sub
         Public Sub New(ByVal Section As String)
-            StrKeyReader = String.Empty : eReaderReadInputFunc = 0 : eReaderReadInputSec = 0 : eReaderReadResultMod = 0 : StrPathReader = String.Empty : StrSectionReader = Section
+            StrKeyReader = String.Empty : eKeyReaderMode = 0 : eSectionReaderMode = 0 : eValueReaderMode = 0 : StrPathReader = String.Empty : StrSectionReader = Section
         End Sub
         Public Sub New(ByVal Section As String, ByVal propertyName As String)
-            StrKeyReader = propertyName : eReaderReadInputFunc = 0 : eReaderReadInputSec = 0 : eReaderReadResultMod = 0 : StrPathReader = String.Empty : StrSectionReader = Section
+            StrKeyReader = propertyName : eKeyReaderMode = 0 : eSectionReaderMode = 0 : eValueReaderMode = 0 : StrPathReader = String.Empty : StrSectionReader = Section
         End Sub
         Public Sub New(ByVal Section As String, ByVal propertyName As String, ByVal fileName As String)
-            StrKeyReader = propertyName : eReaderReadInputFunc = 0 : eReaderReadInputSec = 0 : eReaderReadResultMod = 0 : StrPathReader = fileName : StrSectionReader = Section
+            StrKeyReader = propertyName : eKeyReaderMode = 0 : eSectionReaderMode = 0 : eValueReaderMode = 0 : StrPathReader = fileName : StrSectionReader = Section
         End Sub
         Public Sub New(ByVal Section As String, ByVal propertyName As String, ByVal fileName As String, ByVal mode As ConversionMode)
-            StrKeyReader = propertyName : eReaderReadInputFunc = 0 : eReaderReadInputSec = 0 : eReaderReadResultMod = 0 : StrPathReader = fileName : StrSectionReader = Section
+            StrKeyReader = propertyName : eKeyReaderMode = 0 : eSectionReaderMode = 0 : eValueReaderMode = 0 : StrPathReader = fileName : StrSectionReader = Section
         End Sub
         Property [Property]() As String
             Get
@@ -290,26 +290,26 @@ NotScramble:
         End Property
         Property PropertyMode() As ConversionMode
             Get
-                Return eReaderReadInputFunc
+                Return eKeyReaderMode
             End Get
             Set(ByVal Value As ConversionMode)
-                eReaderReadInputFunc = Value
+                eKeyReaderMode = Value
             End Set
         End Property
         Property SectionMode() As ConversionMode
             Get
-                Return eReaderReadInputSec
+                Return eSectionReaderMode
             End Get
             Set(ByVal Value As ConversionMode)
-                eReaderReadInputSec = Value
+                eSectionReaderMode = Value
             End Set
         End Property
         Property ValueMode() As ConversionMode
             Get
-                Return eReaderReadResultMod
+                Return eValueReaderMode
             End Get
             Set(ByVal Value As ConversionMode)
-                eReaderReadResultMod = Value
+                eValueReaderMode = Value
             End Set
         End Property
     End Class
